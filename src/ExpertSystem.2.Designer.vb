@@ -1,0 +1,56 @@
+Partial Class ExpertSystem
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents picPlot As System.Windows.Forms.PictureBox
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenCOGOFilesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EditToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenFile As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents cmdZoomIn As System.Windows.Forms.Button
+    Friend WithEvents cmdZoomOut As System.Windows.Forms.Button
+    Friend WithEvents cmdFitView As System.Windows.Forms.Button
+    Friend WithEvents cmdZoomBox As System.Windows.Forms.Button
+    Friend WithEvents cmdPan As System.Windows.Forms.Button
+    Friend WithEvents txtStation100 As System.Windows.Forms.TextBox
+    Friend WithEvents txtStationDec As System.Windows.Forms.TextBox
+    Friend WithEvents txtOffset As System.Windows.Forms.TextBox
+    Friend WithEvents txtEasting As System.Windows.Forms.TextBox
+    Friend WithEvents txtNorthing As System.Windows.Forms.TextBox
+    Friend WithEvents txtElevation As System.Windows.Forms.TextBox
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WindowToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PlanViewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EarthworkToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenDrawingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents NewProjectToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveFile As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents HScrollBar1 As System.Windows.Forms.HScrollBar
+    Friend WithEvents VScrollBar1 As System.Windows.Forms.VScrollBar
+    Friend WithEvents ScheduleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PlansToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmbPictFileName As System.Windows.Forms.ComboBox
+    Friend WithEvents cmdMap As System.Windows.Forms.Button
+    Friend WithEvents SetupToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RefreshToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenPlanMapsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveProjectToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenProjectToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DataToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TCM427ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DigitizeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmdScale As System.Windows.Forms.Button
+    Friend WithEvents txtDist As System.Windows.Forms.TextBox
+    Friend WithEvents CalendarToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveProjectAsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblComplDate As System.Windows.Forms.Label
+    Friend WithEvents lblWorkingDays As System.Windows.Forms.Label
+    Friend WithEvents lblCalendarDays As System.Windows.Forms.Label
+    Friend WithEvents GenerateReportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PrintDocument1 As System.Drawing.Printing.PrintDocument
+    Friend WithEvents lblStartDate As System.Windows.Forms.Label
+    Friend WithEvents cmdStartDate As System.Windows.Forms.Button
+    Friend WithEvents grbMaster As System.Windows.Forms.GroupBox
+End Class
