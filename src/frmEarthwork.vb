@@ -10,6 +10,11 @@ Public Class frmEarthwork
         AddHandler cmdOK.Click, AddressOf cmdOK_Click
     End Sub
 
+    Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        ExpertSystem.COGO(ExpertSystem.activeCOGO) = Model
+        Me.Close()
+    End Sub
+
     Private Sub frmEarthwork_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer
 

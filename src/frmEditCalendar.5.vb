@@ -260,6 +260,36 @@ Partial Public Class frmEditCalendar
         End If
     End Sub
 
+    ''' <summary>
+    ''' Lays out the year calendar and marks the period of the constraint selected in
+    ''' lstConstraints (row i is PlotConstraints(i)) in bold; All Years rows by month and day.
+    ''' </summary>
+    Private Sub UpdateCalendar()
+        YearCalendar.CalendarDimensions = New Size(4, calRows)
+        YearCalendar.RemoveAllBoldedDates()
+        YearCalendar.RemoveAllAnnuallyBoldedDates()
+        Dim i As Integer = lstConstraints.SelectedIndex
+        If i >= 0 And i < ExpertSystem.numPlotConstraints Then
+            Dim FirstDay As Date = ExpertSystem.PlotConstraints(i).FirstDay
+            Dim LastDay As Date = ExpertSystem.PlotConstraints(i).LastDay
+            If ExpertSystem.PlotConstraints(i).AllYears Then
+                ' Year-less rows may run over New Year, as 12/1 to 3/31 does.
+                FirstDay = DateSerial(2000, FirstDay.Month, FirstDay.Day)
+                LastDay = DateSerial(2000, LastDay.Month, LastDay.Day)
+                If LastDay < FirstDay Then LastDay = LastDay.AddYears(1)
+            End If
+            Do While FirstDay <= LastDay
+                If ExpertSystem.PlotConstraints(i).AllYears Then
+                    YearCalendar.AddAnnuallyBoldedDate(FirstDay)
+                Else
+                    YearCalendar.AddBoldedDate(FirstDay)
+                End If
+                FirstDay = FirstDay.AddDays(1)
+            Loop
+        End If
+        YearCalendar.UpdateBoldedDates()
+    End Sub
+
     Private Sub lstConstraints_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lstConstraints.Click
         If lstConstraints.SelectedIndex < 0 Then Exit Sub
         cmbConstraintType.Text = Trim(Mid(lstConstraints.SelectedItem, 1, CCW(0)))

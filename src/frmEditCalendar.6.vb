@@ -158,7 +158,7 @@ Partial Public Class frmEditCalendar
                     End If
                     If PC(bmi).Type = "Holidays" Then
                         If PC(bmi).ActivityNo = kndx Or PC(bmi).ActivityNo = PP.numActivity Then
-                            If CheckHoliday(Year(adte), Month(adte), Day(adte), Weekday(adte)) = True Then
+                            If CheckHoliday(Year(adte), Month(adte), Microsoft.VisualBasic.Day(adte), Weekday(adte)) = True Then
                                 PP.Activity(kndx).WorkableDay(jndx) = False
                                 'This section assigns constraint number to PP object in order to identify activity constraint on next run
                                 PP.Activity(kndx).ConstraintType(jndx) = bmi
@@ -177,7 +177,7 @@ Partial Public Class frmEditCalendar
                             ' RainDayShift is indexed by months counted from January of PL's start
                             ' year. Index 1 is that January, and the array must reach the last
                             ' month of the horizon.
-                            jwre = (Day(adte) + RainDayShift((Year(adte) - Year(PL.StartDate)) * 12 + Month(adte))) * jwte
+                            jwre = (Microsoft.VisualBasic.Day(adte) + RainDayShift((Year(adte) - Year(PL.StartDate)) * 12 + Month(adte))) * jwte
                             ' jwre grows by jwte each day, so its fraction falls in (0.5, 0.5 +
                             ' jwte] about once every 1/jwte days. For example, 6 rain days in a
                             ' 30-day month gives jwte = 0.2, and with no shift days 3, 8, 13, 18,

@@ -118,7 +118,7 @@ Public Class frmNewProject
 
         End If
         ' Rates are loaded only once; a nonzero count means they are already in memory.
-        If ExpertSystem.numIDOTTypes = 0 Then
+        If ExpertSystem.numEVTAZOTypes = 0 Then
             Dim filename As String
             If ExpertSystem.CashFlow = True Then
                 filename = ExpertSystem.FileDirectory & "CFIDOTProdRates.txt"
@@ -130,19 +130,19 @@ Public Class frmNewProject
             Dim srRates As New System.IO.StreamReader(fsRates)
             ' The first line holds the entry count, which is converted implicitly and throws if it
             ' is not numeric.
-            ExpertSystem.numIDOTTypes = srRates.ReadLine()
+            ExpertSystem.numEVTAZOTypes = srRates.ReadLine()
             ' Reserves numNewCIs extra slots after the file entries for the copy further down.
-            ReDim ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes + ExpertSystem.numNewCIs - 1)
+            ReDim ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes + ExpertSystem.numNewCIs - 1)
             Dim rateLine As String
             Dim idx As Integer = 0
             Do
                 rateLine = srRates.ReadLine
-                ExpertSystem.IDOTActivities(idx).Name = ReadStr(rateLine, 1, ",")
-                ExpertSystem.IDOTActivities(idx).Unit = ReadStr(rateLine, 2, ",")
-                ExpertSystem.IDOTActivities(idx).Low = CSng(ReadStr(rateLine, 3, ","))
-                ExpertSystem.IDOTActivities(idx).High = CSng(ReadStr(rateLine, 4, ","))
+                ExpertSystem.EVTAZOActivities(idx).Name = ReadStr(rateLine, 1, ",")
+                ExpertSystem.EVTAZOActivities(idx).Unit = ReadStr(rateLine, 2, ",")
+                ExpertSystem.EVTAZOActivities(idx).Low = CSng(ReadStr(rateLine, 3, ","))
+                ExpertSystem.EVTAZOActivities(idx).High = CSng(ReadStr(rateLine, 4, ","))
                 idx += 1
-            Loop While idx < ExpertSystem.numIDOTTypes
+            Loop While idx < ExpertSystem.numEVTAZOTypes
             srRates.Close()
 
             ' When opening a project without stages, non-master plan activities missing from the
@@ -152,17 +152,17 @@ Public Class frmNewProject
                     For b = 0 To ExpertSystem.Plan.numActivity - 1
                         If ExpertSystem.Plan.Activity(b).MasterActivity = False Then
                             Dim HaveItem As Boolean = False
-                            For c = 0 To ExpertSystem.numIDOTTypes - 1
-                                If ExpertSystem.IDOTActivities(c).Name = ExpertSystem.Plan.Activity(b).Name Then
+                            For c = 0 To ExpertSystem.numEVTAZOTypes - 1
+                                If ExpertSystem.EVTAZOActivities(c).Name = ExpertSystem.Plan.Activity(b).Name Then
                                     HaveItem = True
                                 End If
 
                             Next
                             If HaveItem = False Then
-                                ReDim Preserve ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes)
-                                ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes).Name = ExpertSystem.Plan.Activity(b).Name
-                                ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes).Unit = ExpertSystem.Plan.Activity(b).Units
-                                ExpertSystem.numIDOTTypes += 1
+                                ReDim Preserve ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes)
+                                ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes).Name = ExpertSystem.Plan.Activity(b).Name
+                                ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes).Unit = ExpertSystem.Plan.Activity(b).Units
+                                ExpertSystem.numEVTAZOTypes += 1
                             End If
                         End If
                     Next
@@ -176,18 +176,18 @@ Public Class frmNewProject
             ' With 10 critical items and 2 new ones, items 8 and 9 go to numIDOTTypes and
             ' numIDOTTypes + 1.
             For b = 0 To ExpertSystem.numNewCIs - 1
-                ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes + b).Name = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).Name
-                ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes + b).Unit = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).Unit
-                ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes + b).Low = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).Low
-                ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes + b).High = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).High
+                ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes + b).Name = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).Name
+                ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes + b).Unit = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).Unit
+                ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes + b).Low = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).Low
+                ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes + b).High = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).High
             Next
             ' The count rises only after the copy, so the slot indices above start at the file
             ' count.
-            ExpertSystem.numIDOTTypes += ExpertSystem.numNewCIs
+            ExpertSystem.numEVTAZOTypes += ExpertSystem.numNewCIs
             For c = 0 To ExpertSystem.Plan.numActivity - 1
                 Dim HaveItem As Boolean = False
-                For d = 0 To ExpertSystem.numIDOTTypes - 1
-                    If ExpertSystem.IDOTActivities(d).Name = ExpertSystem.Plan.Activity(c).Name Then
+                For d = 0 To ExpertSystem.numEVTAZOTypes - 1
+                    If ExpertSystem.EVTAZOActivities(d).Name = ExpertSystem.Plan.Activity(c).Name Then
                         HaveItem = True
                     End If
 
@@ -199,14 +199,14 @@ Public Class frmNewProject
                     ' start positions positive, since And evaluates both sides.
                     If Len(ExpertSystem.Plan.Activity(c).Name) > 10 Then
                         If (Mid(ExpertSystem.Plan.Activity(c).Name, Len(ExpertSystem.Plan.Activity(c).Name) - 7, 8) <> "Parallel") And (Mid(ExpertSystem.Plan.Activity(c).Name, Len(ExpertSystem.Plan.Activity(c).Name) - 5, 6) <> "Series") Then
-                            ReDim Preserve ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes)
-                            ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes).Name = ExpertSystem.Plan.Activity(c).Name
-                            ExpertSystem.numIDOTTypes += 1
+                            ReDim Preserve ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes)
+                            ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes).Name = ExpertSystem.Plan.Activity(c).Name
+                            ExpertSystem.numEVTAZOTypes += 1
                         End If
                     Else
-                        ReDim Preserve ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes)
-                        ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes).Name = ExpertSystem.Plan.Activity(c).Name
-                        ExpertSystem.numIDOTTypes += 1
+                        ReDim Preserve ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes)
+                        ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes).Name = ExpertSystem.Plan.Activity(c).Name
+                        ExpertSystem.numEVTAZOTypes += 1
 
                     End If
                 End If
@@ -449,15 +449,15 @@ Public Class frmNewProject
                         Next
                         For b = 0 To ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).numActivity - 1
                             Dim HaveItem As Boolean = False
-                            For c = 0 To ExpertSystem.numIDOTTypes - 1
-                                If ExpertSystem.IDOTActivities(c).Name = ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).ActivityName(b) Then
+                            For c = 0 To ExpertSystem.numEVTAZOTypes - 1
+                                If ExpertSystem.EVTAZOActivities(c).Name = ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).ActivityName(b) Then
                                     HaveItem = True
                                 End If
                             Next
                             If HaveItem = False Then
-                                ReDim Preserve ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes)
-                                ExpertSystem.IDOTActivities(ExpertSystem.numIDOTTypes).Name = ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).ActivityName(b)
-                                ExpertSystem.numIDOTTypes += 1
+                                ReDim Preserve ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes)
+                                ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes).Name = ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).ActivityName(b)
+                                ExpertSystem.numEVTAZOTypes += 1
                             End If
                         Next
 
@@ -563,6 +563,14 @@ Public Class frmNewProject
         ' template also enables cmdOK unless the form grew and cmdOK was moved.
         EnableReviewButton(Me, CType(sender, ComboBox).Top)
     End Sub
+    Private Sub ReviewStage(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        ' The row of the button gives the stage, as in StageTemplateSelected.
+        ExpertSystem.StageNo = CInt((CType(sender, Button).Top - cmdReview.Top) / 30)
+        ExpertSystem.TemplateNo = ExpertSystem.Stages(ExpertSystem.StageNo).templateNo
+        CType(sender, Button).Enabled = False
+        Dim frmtemplateDialog As New frmTemplate()
+        frmtemplateDialog.Show()
+    End Sub
     Private Sub EnableReviewButton(ByVal ctrlParent As Control, ByVal buttonTop As Integer)
         Dim c As Integer = 0
         For Each ctl As Control In ctrlParent.Controls
@@ -603,6 +611,97 @@ Public Class frmNewProject
     Public Sub New()
         InitializeComponent()
         AddHandler Load, AddressOf frmNewProject_Load
+    End Sub
+
+    ''' <summary>
+    ''' Loads the template library, the critical items and the letting dates once, lists the project
+    ''' types and puts back what an earlier visit stored in SProj.
+    ''' </summary>
+    Private Sub frmNewProject_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim sr As System.IO.StreamReader
+        Dim nextLine As String
+        If ExpertSystem.numTemplates = 0 Then
+            ' The library has the layout InitializeProject reads: a count line, then per template
+            ' its name, abbreviation, activity count and a name and predecessor line per activity.
+            sr = New System.IO.StreamReader("JobTemplates.txt")
+            Dim n As Integer = CInt(sr.ReadLine())
+            ReDim ExpertSystem.TemplateLibrary(n - 1)
+            For b = 0 To n - 1
+                With ExpertSystem.TemplateLibrary(b)
+                    .Name = sr.ReadLine()
+                    .Abbr = sr.ReadLine()
+                    .numActivity = CInt(sr.ReadLine())
+                    ReDim .ActivityName(.numActivity - 1)
+                    ReDim .PredString(.numActivity - 1)
+                    For c = 0 To .numActivity - 1
+                        .ActivityName(c) = sr.ReadLine()
+                        .PredString(c) = sr.ReadLine()
+                    Next
+                End With
+            Next
+            sr.Close()
+            ExpertSystem.numTemplates = n
+        End If
+        If ExpertSystem.numCriticalItems = 0 Then
+            ' Name,Unit,Low,High, then optionally LRSlope,LRIntercept,PLSlope,PLIntercept,CTemp,
+            ' MinMeanMax,HighTemp,MinMeanMaxHT,CrewType.
+            sr = New System.IO.StreamReader("IDOTProdRates.txt")
+            Dim n As Integer = CInt(sr.ReadLine())
+            ReDim ExpertSystem.CriticalItems(n - 1)
+            For b = 0 To n - 1
+                nextLine = sr.ReadLine()
+                With ExpertSystem.CriticalItems(b)
+                    .Name = ReadStr(nextLine, 1, ",")
+                    .ShortName = Mid(.Name, 1, 12)
+                    .Unit = ReadStr(nextLine, 2, ",")
+                    .Low = Val(ReadStr(nextLine, 3, ","))
+                    .High = Val(ReadStr(nextLine, 4, ","))
+                    .LRSlope = Val(ReadStr(nextLine, 5, ","))
+                    .LRIntercept = Val(ReadStr(nextLine, 6, ","))
+                    .PLSlope = Val(ReadStr(nextLine, 7, ","))
+                    .PLIntercept = Val(ReadStr(nextLine, 8, ","))
+                    .CTemp = Val(ReadStr(nextLine, 9, ","))
+                    .MinMeanMax = ReadStr(nextLine, 10, ",")
+                    .HighTemp = Val(ReadStr(nextLine, 11, ","))
+                    .MinMeanMaxHT = ReadStr(nextLine, 12, ",")
+                    .CrewType = ReadStr(nextLine, 13, ",")
+                End With
+            Next
+            sr.Close()
+            ExpertSystem.numCriticalItems = n
+        End If
+        For b = 0 To ExpertSystem.numTemplates - 1
+            cmbProjectType.Items.Add(ExpertSystem.TemplateLibrary(b).Name)
+        Next
+        cmbProjectType.Items.Add("Saved Template")
+        sr = New System.IO.StreamReader("LettingDates.txt")
+        nextLine = sr.ReadLine()
+        Do While nextLine <> ""
+            cmbLettingDate.Items.Add(nextLine)
+            nextLine = sr.ReadLine()
+        Loop
+        sr.Close()
+        If ExpertSystem.SProj.LettingDate <> Nothing Then
+            cmbLettingDate.Text = ExpertSystem.SProj.LettingDate.ToShortDateString
+            txtDaysToAward.Text = ExpertSystem.SProj.DaysToAward
+            txtDaysToStart.Text = ExpertSystem.SProj.DaysToStart
+            txtStartDate.Text = ExpertSystem.SProj.StartDate.ToShortDateString
+            findLabel(Me, "Project", "Project: " & ExpertSystem.SProj.ContractNo)
+            findLabel(Me, "Route", "Route: " & ExpertSystem.SProj.RouteNo)
+            findLabel(Me, "Description", "Description: " & ExpertSystem.SProj.Description)
+            findLabel(Me, "Section", "Section: " & ExpertSystem.SProj.Section)
+            findLabel(Me, "County", "County: " & ExpertSystem.SProj.County)
+            findLabel(Me, "Scheduler", "Scheduler: " & ExpertSystem.SProj.Scheduler)
+        End If
+        If ExpertSystem.StartAction = "OpenProject" Then
+            ' The plan read from the file stays: the type is shown without its selection handler.
+            RemoveHandler cmbProjectType.SelectedIndexChanged, AddressOf cmbProjectType_SelectedIndexChanged
+            cmbProjectType.Text = ExpertSystem.SProj.ProjectType
+            AddHandler cmbProjectType.SelectedIndexChanged, AddressOf cmbProjectType_SelectedIndexChanged
+            cmdOK.Enabled = True
+        End If
+        StillInitializing = False
+        If txtStartDate.Text = "" And cmbLettingDate.Items.Count > 0 Then cmbLettingDate.SelectedIndex = 0
     End Sub
 
     ''' <summary>
