@@ -1,0 +1,158 @@
+Imports System.Threading
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs the program's forms on one STA thread with a message loop, as the program runs them, and
+''' answers the modal dialogs they open (MsgBox, InputBox, file dialogs) from a queue.
+''' </summary>
+Friend Module UI
+    Private uiThread As Thread
+    Private host As Control
+    Private ReadOnly answers As New Queue(Of Action(Of Form))
+    Private ReadOnly seen As New HashSet(Of Form)
+    Private ReadOnly firstSeen As New Dictionary(Of Form, DateTime)
+    Public ReadOnly Log As New List(Of String)
+
+    Private Sub Start()
+        If uiThread IsNot Nothing Then Exit Sub
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Dim ready As New ManualResetEvent(False)
+        uiThread = New Thread(Sub()
+                                  host = New Control()
+                                  host.CreateControl()
+                                  Dim handle = host.Handle
+                                  Dim t As New System.Windows.Forms.Timer With {.Interval = 150}
+                                  AddHandler t.Tick, AddressOf Answer
+                                  t.Start()
+                                  ready.Set()
+                                  Application.Run()
+                              End Sub)
+        uiThread.SetApartmentState(ApartmentState.STA)
+        uiThread.IsBackground = True
+        uiThread.Start()
+        ready.WaitOne()
+    End Sub
+
+    ''' <summary>Runs the action on the UI thread and waits for it; its exception is rethrown.</summary>
+    Public Sub Run(ByVal action As Action)
+        Start()
+        Dim err As Exception = Nothing
+        host.Invoke(Sub()
+                        Try
+                            action()
+                        Catch ex As Exception
+                            err = ex
+                        End Try
+                    End Sub)
+        If err IsNot Nothing Then Throw New Exception("On the UI thread: " & err.ToString(), err)
+    End Sub
+
+    Public Function Run(Of T)(ByVal fn As Func(Of T)) As T
+        Dim result As T
+        Run(Sub() result = fn())
+        Return result
+    End Function
+
+    ''' <summary>Lets queued events run for about the given time.</summary>
+    Public Sub Pump(Optional ByVal ms As Integer = 300)
+        Dim until = DateTime.Now.AddMilliseconds(ms)
+        Do While DateTime.Now < until
+            Run(Sub() Application.DoEvents())
+            Thread.Sleep(20)
+        Loop
+    End Sub
+
+    ''' <summary>Queues the answer for the next modal dialog that opens.</summary>
+    Public Sub WhenDialog(ByVal handler As Action(Of Form))
+        SyncLock answers
+            answers.Enqueue(handler)
+        End SyncLock
+    End Sub
+
+    Public Sub Click(ByVal text As String)
+        WhenDialog(Sub(f) ButtonOf(f, text).PerformClick())
+    End Sub
+
+    ''' <summary>Types the text into the dialog's first text box (or file name box), then clicks the button.</summary>
+    Public Sub Enter(ByVal value As String, Optional ByVal button As String = "OK")
+        WhenDialog(Sub(f)
+                       Dim box = AllControls(f).FirstOrDefault(Function(c) (TypeOf c Is TextBox OrElse (TypeOf c Is ComboBox AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown)) AndAlso c.Visible)
+                       box.Text = value
+                       ButtonOf(f, button).PerformClick()
+                   End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Starts over as a new run of the program would: every form is disposed (not closed, since
+    ''' closing the main window ends the program) and the default instances are made anew.
+    ''' </summary>
+    Public Sub Fresh()
+        Run(Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                    f.Dispose()
+                Next
+                With WindowsApplication1.My.MyProject.Forms
+                    .ExpertSystem = Nothing
+                    .frmCALTALIA = Nothing
+                    .frmNewProject = Nothing
+                    .frmProjInfo = Nothing
+                    .frmTemplate = Nothing
+                    .frmEditCalendar = Nothing
+                End With
+            End Sub)
+        SyncLock answers
+            answers.Clear()
+        End SyncLock
+        Log.Clear()
+    End Sub
+
+    Public ReadOnly Property Forms As WindowsApplication1.My.MyProject.MyForms
+        Get
+            Return WindowsApplication1.My.MyProject.Forms
+        End Get
+    End Property
+
+    Public Function Pending() As Integer
+        SyncLock answers
+            Return answers.Count
+        End SyncLock
+    End Function
+
+    Public Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Dim list As New List(Of Control)
+        For Each c As Control In parent.Controls
+            list.Add(c)
+            list.AddRange(AllControls(c))
+        Next
+        Return list
+    End Function
+
+    Public Function ButtonOf(ByVal f As Control, ByVal text As String) As Button
+        Return AllControls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = text)
+    End Function
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If f.Modal AndAlso f.Visible AndAlso Not seen.Contains(f) Then
+                ' A dialog is answered once it has settled on the screen.
+                If Not firstSeen.ContainsKey(f) Then firstSeen(f) = DateTime.Now
+                If DateTime.Now < firstSeen(f).AddMilliseconds(400) Then Continue For
+                seen.Add(f)
+                Dim handler As Action(Of Form) = Nothing
+                SyncLock answers
+                    If answers.Count > 0 Then handler = answers.Dequeue()
+                End SyncLock
+                Log.Add(f.GetType().Name & " """ & f.Text & """: " & String.Join(" | ", AllControls(f).Select(Function(c) c.GetType().Name & "=" & c.Text)))
+                If handler Is Nothing Then
+                    ' An unexpected dialog fails the test instead of hanging it.
+                    f.Close()
+                Else
+                    ' Answered after this tick, so a dialog the answer opens is answered too.
+                    host.BeginInvoke(handler, f)
+                End If
+                Exit For
+            End If
+        Next
+    End Sub
+End Module
