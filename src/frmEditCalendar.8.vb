@@ -79,7 +79,7 @@ Partial Public Class frmEditCalendar
             newCCW(1) = newCCW(0)
             ' Columns 2 and 3 are the half-block day fields, so they share one value, as columns 0
             ' and 1 do.
-            newCCW(2) = (blockWidth / 2 - 2 * aaa) / (courFont11Height / sizeAdjust * aaa)
+            newCCW(2) = Math.Max(10, (blockWidth / 2 - 2 * aaa) / (courFont11Height / sizeAdjust * aaa)) ' a whole date, as 10/15/2025
             newCCW(3) = newCCW(2)
         End If
 

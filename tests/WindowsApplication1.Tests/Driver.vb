@@ -3,6 +3,7 @@
 ''' </summary>
 Module Driver
     Sub Main(ByVal args As String())
+        UI.Trace = True
         Dim t = System.Type.GetType("WindowsApplication1.Tests." & args(0))
         For Each m In t.GetMethods().Where(Function(x) x.GetCustomAttributes(GetType(FactAttribute), False).Any())
             Try
@@ -13,5 +14,6 @@ Module Driver
             End Try
         Next
         Console.WriteLine(String.Join(vbLf, UI.Log))
+        If args.Length > 1 Then UI.Pump(CInt(args(1)) * 1000)
     End Sub
 End Module

@@ -9,10 +9,11 @@ Imports System.Threading
 Friend Module UI
     Private uiThread As Thread
     Private host As Control
-    Private ReadOnly answers As New Queue(Of Action(Of Form))
+    Private ReadOnly answers As New Queue(Of KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form)))
     Private ReadOnly seen As New HashSet(Of Form)
     Private ReadOnly firstSeen As New Dictionary(Of Form, DateTime)
     Public ReadOnly Log As New List(Of String)
+    Public Trace As Boolean
 
     Private Sub Start()
         If uiThread IsNot Nothing Then Exit Sub
@@ -65,8 +66,13 @@ Friend Module UI
 
     ''' <summary>Queues the answer for the next modal dialog that opens.</summary>
     Public Sub WhenDialog(ByVal handler As Action(Of Form))
+        WhenForm(Function(f) f.Modal, handler)
+    End Sub
+
+    ''' <summary>Queues the handler for the next form the test matches, modal or not.</summary>
+    Public Sub WhenForm(ByVal match As Func(Of Form, Boolean), ByVal handler As Action(Of Form))
         SyncLock answers
-            answers.Enqueue(handler)
+            answers.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(match, handler))
         End SyncLock
     End Sub
 
@@ -134,25 +140,36 @@ Friend Module UI
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-            If f.Modal AndAlso f.Visible AndAlso Not seen.Contains(f) Then
-                ' A dialog is answered once it has settled on the screen.
-                If Not firstSeen.ContainsKey(f) Then firstSeen(f) = DateTime.Now
-                If DateTime.Now < firstSeen(f).AddMilliseconds(400) Then Continue For
-                seen.Add(f)
-                Dim handler As Action(Of Form) = Nothing
+            If Not f.Visible OrElse seen.Contains(f) Then Continue For
+            Dim handler As Action(Of Form) = Nothing
+            SyncLock answers
+                If answers.Count > 0 AndAlso answers.Peek().Key(f) Then handler = answers.Peek().Value
+            End SyncLock
+            If handler Is Nothing And Not f.Modal Then Continue For
+            ' A form is answered once it has settled on the screen.
+            If Not firstSeen.ContainsKey(f) Then firstSeen(f) = DateTime.Now
+            If DateTime.Now < firstSeen(f).AddMilliseconds(400) Then Continue For
+            seen.Add(f)
+            Log.Add(f.GetType().Name & " """ & f.Text & """: " & String.Join(" | ", AllControls(f).Where(Function(c) TypeOf c Is Label).Select(Function(c) c.Text)))
+            If Trace Then Console.WriteLine(Log.Last())
+            If handler Is Nothing Then
+                ' An unexpected dialog is closed, so the test fails instead of hanging.
+                f.Close()
+            Else
                 SyncLock answers
-                    If answers.Count > 0 Then handler = answers.Dequeue()
+                    answers.Dequeue()
                 End SyncLock
-                Log.Add(f.GetType().Name & " """ & f.Text & """: " & String.Join(" | ", AllControls(f).Select(Function(c) c.GetType().Name & "=" & c.Text)))
-                If handler Is Nothing Then
-                    ' An unexpected dialog fails the test instead of hanging it.
-                    f.Close()
-                Else
-                    ' Answered after this tick, so a dialog the answer opens is answered too.
-                    host.BeginInvoke(handler, f)
-                End If
-                Exit For
+                ' Answered after this tick, so a dialog the answer opens is answered too.
+                ' A timer, since Mono's DoEvents runs timers but not posted invokes.
+                Dim once As New System.Windows.Forms.Timer With {.Interval = 10}
+                AddHandler once.Tick, Sub()
+                                          once.Stop()
+                                          once.Dispose()
+                                          handler(f)
+                                      End Sub
+                once.Start()
             End If
+            Exit For
         Next
     End Sub
 End Module
