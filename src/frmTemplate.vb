@@ -396,7 +396,7 @@ Public Class frmTemplate
 
         ' Shifting runs from the bottom up, so each row is copied into the free slot below it
         ' before it is overwritten.
-        For i = numActivities - 1 To ActNo Step -1
+        For i = numActivities - 1 To ActNo + 1 Step -1
             For j = 0 To 5
                 TAs(j, i) = TAs(j, i - 1)
             Next j

@@ -173,3 +173,22 @@ Friend Module UI
         Next
     End Sub
 End Module
+
+''' <summary>Raises a control's protected mouse and focus events, as a user's click or Tab does.</summary>
+Friend Module Raise
+    Private Sub Invoke(ByVal c As Control, ByVal method As String, ByVal args As EventArgs)
+        GetType(Control).GetMethod(method, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, {args})
+    End Sub
+
+    Public Sub MouseDown(ByVal c As Control, Optional ByVal button As MouseButtons = MouseButtons.Left)
+        Invoke(c, "OnMouseDown", New MouseEventArgs(button, 1, 2, 2, 0))
+    End Sub
+
+    Public Sub Click(ByVal c As Control)
+        Invoke(c, "OnClick", EventArgs.Empty)
+    End Sub
+
+    Public Sub Leave(ByVal c As Control)
+        Invoke(c, "OnLeave", EventArgs.Empty)
+    End Sub
+End Module

@@ -1,0 +1,119 @@
+Public Class TemplateTests
+    Private Shared Function Row(ByVal t As frmTemplate, ByVal i As Integer) As Button
+        Return t.Controls.OfType(Of Button)().Where(Function(b) b.Width = 350).OrderBy(Function(b) b.Top).ElementAt(i)
+    End Function
+
+    Private Shared Function TA(ByVal t As frmTemplate, ByVal column As Integer, ByVal index As Integer) As String
+        Return t.TAs(column, index)
+    End Function
+
+    Private Shared Sub AddDelete(ByVal t As frmTemplate, ByVal index As Integer, ByVal choice As Integer)
+        Raise.MouseDown(Row(t, index))
+        t.lstAddDelete.SelectedIndex = choice
+        Raise.Click(t.lstAddDelete)
+    End Sub
+
+    Private Shared Sub Choose(ByVal t As frmTemplate, ByVal item As String)
+        Dim chooser = t.Controls.OfType(Of ComboBox)().Single()
+        chooser.SelectedItem = item
+    End Sub
+
+    Private Shared Function Review(ByVal projectType As String) As frmTemplate
+        NewProjectTests.StartNewProject(0)
+        UI.Run(Sub()
+                   UI.Forms.frmNewProject.cmbProjectType.SelectedItem = projectType
+                   UI.Forms.frmNewProject.cmdReview.PerformClick()
+               End Sub)
+        UI.Pump()
+        Return UI.Run(Function() NewProjectTests.Open(Of frmTemplate)())
+    End Function
+
+    <Fact>
+    Public Sub RowsAreAddedDeletedRenamedAndTheTemplateUpdatesTheSchedule()
+        Dim t = Review("Resurfacing")
+        Dim est = IO.Path.Combine(IO.Path.GetTempPath(), "revised.est")
+        IO.File.Delete(est)
+        UI.Run(Sub()
+                   ' Add Above on the first row, then a critical item for it.
+                   AddDelete(t, 0, 0)
+                   Choose(t, "Tree Removal")
+                   Assert.Equal("Tree Removal", TA(t, 0, 0))
+                   Assert.Equal("Mobilization", TA(t, 0, 1))
+                   Assert.Equal("1", TA(t, 1, 1))
+                   ' Delete the new row again; the numbers close up.
+                   AddDelete(t, 0, 1)
+                   Assert.Equal("Mobilization", TA(t, 0, 0))
+                   Assert.Equal("1", TA(t, 1, 1))
+                   ' Add Below the last row.
+                   AddDelete(t, 4, 2)
+                   Choose(t, "Seeding")
+                   Assert.Equal("Seeding", TA(t, 0, 5))
+                   Assert.Equal("5", TA(t, 1, 5))
+               End Sub)
+        ' A new critical item through "Other".
+        UI.WhenForm(Function(f) TypeOf f Is frmNewCI, Sub(f)
+                                                         Dim ci = CType(f, frmNewCI)
+                                                         ci.txtName.Text = "Sign Installation"
+                                                         ci.txtUnits.Text = "each"
+                                                         ci.cmdOK.PerformClick()
+                                                     End Sub)
+        UI.Run(Sub()
+                   AddDelete(t, 5, 2)
+                   Choose(t, "Other")
+                   Assert.Equal("Sign Installation", TA(t, 0, 6))
+                   Assert.Equal(1, UI.Forms.ExpertSystem.numNewCIs)
+               End Sub)
+        ' Right click renames.
+        UI.Enter("Cold Milling")
+        UI.Run(Sub() Raise.MouseDown(Row(t, 1), MouseButtons.Right))
+        UI.Enter(est, "Save")
+        UI.Run(Sub()
+                   Assert.Equal("Cold Milling", TA(t, 4, 1))
+                   ' Predecessors and quantity.
+                   Dim pred = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Width = 140).OrderBy(Function(b) b.Top).ElementAt(2)
+                   pred.Text = "1, 2s"
+                   Assert.Equal("1,2S", TA(t, 1, 2).Replace(" ", ""))
+                   Dim qty = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Left = t.Label4a.Left).OrderBy(Function(b) b.Top).ElementAt(2)
+                   qty.Text = "4000"
+                   Raise.Leave(qty)
+                   Assert.Equal("4000", TA(t, 2, 2))
+                   t.cmdSave.PerformClick()
+               End Sub)
+        Assert.Equal({"C-100", "7", "Mobilization", "0", "Milling", "1"}, IO.File.ReadAllLines(est).Take(6).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ProductionFollowsTheRateSourceAndUpdateReschedules()
+        Dim t = Review("Resurfacing")
+        UI.Run(Sub()
+                   Dim qty = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Left = t.Label4a.Left).OrderBy(Function(b) b.Top).ElementAt(2)
+                   qty.Text = "4000"
+                   Raise.Leave(qty)
+                   t.chkCalcProd.Checked = True
+                   Assert.Equal("1500", TA(t, 3, 2))
+                   t.cmdProductionRateSource.PerformClick()
+                   Assert.Equal("Linear", t.cmdProductionRateSource.Text)
+                   Assert.Equal("1000", TA(t, 3, 2))
+                   t.cmdProductionRateSource.PerformClick()
+                   Assert.Equal("1552", TA(t, 3, 2))
+                   t.cmdProductionRateSource.PerformClick()
+                   Assert.Equal("1500", TA(t, 3, 2))
+                   t.cmdAccept.PerformClick()
+                   Assert.Equal("Update", t.cmdAccept.Text)
+                   Assert.True(UI.Forms.frmNewProject.cmdOK.Enabled)
+               End Sub)
+        NewProjectTests.Schedule()
+        UI.Run(Sub()
+                   Dim es = UI.Forms.ExpertSystem
+                   Assert.Equal(3, es.Plan.Activity(2).Duration)
+                   Dim before = es.Plan.Activity(4).ES
+                   Assert.Equal(es.Plan.Activity(3).EF, before)
+                   Dim pred = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Width = 140).OrderBy(Function(b) b.Top).ElementAt(4)
+                   pred.Text = "3"
+                   Assert.True(t.cmdAccept.Enabled)
+                   t.cmdAccept.PerformClick()
+                   Assert.Equal(es.Plan.Activity(2).EF, es.Plan.Activity(4).ES)
+                   Assert.True(es.Plan.Activity(4).ES < before)
+               End Sub)
+    End Sub
+End Class
