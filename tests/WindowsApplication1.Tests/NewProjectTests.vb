@@ -78,4 +78,23 @@ Public Class NewProjectTests
                    Assert.True(es.PlotCalendarDefined)
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub MasterActivityRepeatsItsSubTemplate()
+        NewProjectTests.StartNewProject(0)
+        NewProjectTests.ReviewAndAccept("Reconstruction")
+        UI.Enter("2")
+        Schedule()
+        UI.Run(Sub()
+                   Dim es = UI.Forms.ExpertSystem
+                   Assert.Equal(0, UI.Pending())
+                   Dim master = es.Plan.Activity(3)
+                   Assert.Equal("Culverts - Series", master.Name)
+                   Assert.True(master.MasterActivity)
+                   Assert.Equal(2, master.Master.numRepeats)
+                   Assert.Equal("Pipe Culverts", master.Master.Plan.Activity(0).Name)
+                   Assert.True(master.Duration > 0)
+                   Assert.True(es.Plan.Activity(5).ES >= master.EF)
+               End Sub)
+    End Sub
 End Class
