@@ -68,10 +68,11 @@ Partial Public Class frmEditCalendar
 
         ' These are column widths in characters. With a list width of 800, aaa = 1,
         ' courFont11Height = 16 and sizeAdjust = 1: blockWidth = 200, columns 0 and 1 get
-        ' (200-2)/16 = 12, and columns 2 and 3 get (100-2)/16 = 6, raised to 10 so that a whole
-        ' date fits. aaa and sizeAdjust must be nonzero.
+        ' (200-2)/16 = 12, raised to 20 so that type names stay whole, and columns 2 and 3 get
+        ' (100-2)/16 = 6, raised to 10 so that a whole date fits. aaa and sizeAdjust must be
+        ' nonzero.
         blockWidth = lstConstraints.Width / 4
-        newCCW(0) = (blockWidth - 2 * aaa) / (courFont11Height / sizeAdjust * aaa)
+        newCCW(0) = Math.Max(20, (blockWidth - 2 * aaa) / (courFont11Height / sizeAdjust * aaa)) ' whole type names, as Winter Exclusion
         newCCW(1) = newCCW(0)
         newCCW(2) = Math.Max(10, (blockWidth / 2 - 2 * aaa) / (courFont11Height / sizeAdjust * aaa)) ' a whole date, as 10/15/2025
         newCCW(3) = newCCW(2)

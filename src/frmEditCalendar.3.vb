@@ -2,9 +2,9 @@ Partial Public Class frmEditCalendar
     Inherits System.Windows.Forms.Form
 
     Private Sub LoadDefaults() 'Load default constraints
-        ' ReDim without Preserve discards earlier contents and leaves 121 zeroed elements, indices
-        ' 0 to 120.
-        ReDim RainDaysPerMonth(120) 'ReDim the RainDaysPerMonth array to its default
+        ' ReDim without Preserve discards earlier contents and leaves 193 zeroed elements, indices
+        ' 0 to 192, as many as Rain-Historical writes (16 years of 12 months).
+        ReDim RainDaysPerMonth(192) 'ReDim the RainDaysPerMonth array to its default
 
         Dim strdummy As String
         Dim filestr As System.IO.FileStream

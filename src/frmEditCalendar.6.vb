@@ -367,8 +367,8 @@ Partial Public Class frmEditCalendar
             SaveCalendar(My.Forms.ExpertSystem.SProj, My.Forms.ExpertSystem.PlotPlan, My.Forms.ExpertSystem.Plan, My.Forms.ExpertSystem.PlotConstraints, My.Forms.ExpertSystem.numPlotConstraints)
             'project-level is saved to stages
             CopySProj(My.Forms.ExpertSystem.SProj, My.Forms.ExpertSystem.Stages(calStageNo).SProj)
-            CopyPlan(My.Forms.ExpertSystem.Stages(calStageNo).Plan, My.Forms.ExpertSystem.Stages(calStageNo).Plan, True, 38)
-            CopyPlan(My.Forms.ExpertSystem.Stages(calStageNo).PlotPlan, My.Forms.ExpertSystem.Stages(calStageNo).PlotPlan, True, 39)
+            CopyPlan(My.Forms.ExpertSystem.Plan, My.Forms.ExpertSystem.Stages(calStageNo).Plan, True, 38)
+            CopyPlan(My.Forms.ExpertSystem.PlotPlan, My.Forms.ExpertSystem.Stages(calStageNo).PlotPlan, True, 39)
         Else
             SaveCalendar(My.Forms.ExpertSystem.SProj, My.Forms.ExpertSystem.PlotPlan, My.Forms.ExpertSystem.Plan, My.Forms.ExpertSystem.PlotConstraints, My.Forms.ExpertSystem.numPlotConstraints)
         End If

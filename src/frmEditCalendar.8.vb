@@ -75,7 +75,7 @@ Partial Public Class frmEditCalendar
                 cmbConstraintType.Left + 3 * blockWidth
             cmbActivity.Width = blockWidth
             Label1.Left = cmbActivity.Left
-            newCCW(0) = (blockWidth - 2 * aaa) / (courFont11Height / sizeAdjust * aaa)
+            newCCW(0) = Math.Max(20, (blockWidth - 2 * aaa) / (courFont11Height / sizeAdjust * aaa)) ' whole type names, as Winter Exclusion
             newCCW(1) = newCCW(0)
             ' Columns 2 and 3 are the half-block day fields, so they share one value, as columns 0
             ' and 1 do.

@@ -1,0 +1,84 @@
+Public Class CalendarTests
+    Private Shared Function Rows(ByVal cal As frmEditCalendar) As String()
+        Return cal.lstConstraints.Items.Cast(Of String)().ToArray()
+    End Function
+
+    Private Shared Sub SelectRow(ByVal cal As frmEditCalendar, ByVal index As Integer)
+        cal.lstConstraints.SelectedIndex = index
+        Raise.Click(cal.lstConstraints)
+    End Sub
+
+    Friend Shared Function Scheduled() As WindowsApplication1.ExpertSystem
+        NewProjectTests.StartNewProject(0)
+        NewProjectTests.ReviewAndAccept("Resurfacing")
+        NewProjectTests.Schedule()
+        Return UI.Run(Function() UI.Forms.ExpertSystem)
+    End Function
+
+    <Fact>
+    Public Sub ConstraintsAreEditedAndSaveAndCloseMoveTheSchedule()
+        Dim es = Scheduled()
+        Dim before = UI.Run(Function() es.SProj.FinishDate)
+        UI.Run(Sub() es.CalendarToolStripMenuItem.PerformClick())
+        UI.Pump()
+        UI.Click("OK")
+        UI.Run(Sub()
+                   Dim cal = UI.Forms.frmEditCalendar
+                   Dim listed = Rows(cal)
+                   Assert.Equal(4, listed.Length)
+                   Assert.StartsWith("Weekends-2 day", listed(0))
+                   Assert.StartsWith("Holidays", listed(1))
+                   Assert.StartsWith("Rain-BDE 66-2C", listed(2))
+                   Assert.StartsWith("Winter Exclusion", listed(3))
+                   ' A selected row fills the edit fields and shows its period on the calendar.
+                   SelectRow(cal, 3)
+                   Assert.Equal("Winter Exclusion", cal.cmbConstraintType.Text)
+                   Assert.Equal("12/1", cal.txtFirstDay.Text)
+                   Assert.Equal("4/30", cal.txtLastDay.Text)
+                   Assert.True(cal.chkAllYears.Checked)
+                   Assert.Equal("Delete", cal.cmdAddConstraint.Text)
+                   Assert.Equal(151, cal.YearCalendar.AnnuallyBoldedDates.Length)
+                   ' Add a one-time closure.
+                   cal.cmbConstraintType.SelectedItem = "Permits"
+                   Assert.Equal("Add", cal.cmdAddConstraint.Text)
+                   cal.txtConstraintName.Text = "Closure"
+                   cal.chkAllYears.Checked = False
+                   cal.txtFirstDay.Text = "5/3/2027"
+                   cal.txtLastDay.Text = "5/21/2027"
+                   cal.cmbActivity.Text = "All"
+                   cal.cmdAddConstraint.PerformClick()
+                   Assert.Equal(5, Rows(cal).Length)
+                   ' Modify it.
+                   SelectRow(cal, 4)
+                   Assert.Equal("5/21/2027", cal.txtLastDay.Text)
+                   Assert.Equal(19, cal.YearCalendar.BoldedDates.Length)
+                   cal.txtLastDay.Text = "5/28/2027"
+                   Assert.Equal("Modify", cal.cmdAddConstraint.Text)
+                   cal.cmdAddConstraint.PerformClick()
+                   Assert.Contains("5/28/2027", Rows(cal)(4))
+                   ' A second rain constraint is added with a warning, then deleted.
+                   cal.cmbConstraintType.SelectedItem = "Rain-Historical"
+                   cal.txtConstraintName.Text = "History"
+                   cal.chkAllYears.Checked = True
+                   cal.txtFirstDay.Text = "1/1"
+                   cal.txtLastDay.Text = "12/31"
+                   cal.cmdAddConstraint.PerformClick()
+                   Assert.Equal(6, Rows(cal).Length)
+                   SelectRow(cal, 5)
+                   cal.cmdAddConstraint.PerformClick()
+                   Assert.Equal(5, Rows(cal).Length)
+                   cal.cmdSave.PerformClick()
+                   cal.cmdClose.PerformClick()
+               End Sub)
+        UI.Run(Sub()
+                   Assert.Equal(0, UI.Pending())
+                   Assert.Equal(5, es.SProj.ProjCalendar.numConstraints)
+                   Assert.True(es.SProj.FinishDate >= before.AddDays(26))
+                   Dim closed = CInt(DateDiff(DateInterval.Day, es.PlotPlan.StartDate, #5/10/2027#))
+                   For k = 0 To es.PlotPlan.numActivity - 1
+                       Assert.False(es.PlotPlan.Activity(k).WorkableDay(closed))
+                       Assert.False(es.PlotPlan.Activity(k).StartDate <= #5/28/2027# And es.PlotPlan.Activity(k).FinishDate >= #5/3/2027# And es.PlotPlan.Activity(k).Duration <= 1)
+                   Next
+               End Sub)
+    End Sub
+End Class
