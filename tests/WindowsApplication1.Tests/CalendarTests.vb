@@ -81,4 +81,48 @@ Public Class CalendarTests
                    Next
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub MapLocatesTheCountyAndTemperatureLimitsBlockColdDays()
+        Dim es = Scheduled()
+        UI.Run(Sub() es.CalendarToolStripMenuItem.PerformClick())
+        UI.Pump()
+        UI.Run(Sub()
+                   Dim cal = UI.Forms.frmEditCalendar
+                   cal.cmdToggleMap.PerformClick()
+                   Assert.True(cal.picMap.Visible)
+                   Assert.Equal("Calendar", cal.cmdToggleMap.Text)
+                   Assert.True(es.SProj.ProjectLocated)
+                   Assert.Equal(54, es.CountyNo)
+                   Assert.Equal(es.CountyGeography(54).YC, CInt(es.SProj.ProjectLocation.Y))
+                   Dim cal1 = es.SProj.ProjCalendar
+                   Assert.True(cal1.MinTemps(10) < 32 And cal1.MinTemps(200) > 60)
+                   Dim southern = cal1.MinTemps(10)
+                   ' Locate, then a click further north gives a colder site.
+                   cal.cmdLocate.PerformClick()
+                   Dim click = GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                   click.Invoke(cal.picMap, {New MouseEventArgs(MouseButtons.Left, 1, 20, 20, 0)})
+                   Assert.True(es.SProj.ProjectLocation.Y < es.CountyGeography(54).YC)
+                   Assert.True(es.SProj.ProjCalendar.MinTemps(10) < southern)
+                   ' Add on the first temperature row adds its constraint to the list.
+                   Dim count = cal.lstConstraints.Items.Count
+                   Dim add = cal.Controls.OfType(Of Button)().Where(Function(b) b.Text = "Add" And b.Top > cal.picMap.Top And b.Visible).OrderBy(Function(b) b.Top).First()
+                   add.PerformClick()
+                   Assert.Equal(count + 1, cal.lstConstraints.Items.Count)
+                   Assert.Equal("HMA Binder Course", es.PlotConstraints(count).Activity)
+                   cal.cmdSave.PerformClick()
+                   cal.cmdClose.PerformClick()
+               End Sub)
+        UI.Run(Sub()
+                   Dim binder = es.PlotPlan.Activity(2), milling = es.PlotPlan.Activity(1)
+                   Dim blocked = 0, open = 0
+                   For d = 1 To 30
+                       Dim i = CInt(DateDiff(DateInterval.Day, es.PlotPlan.StartDate, DateSerial(2027, 11, d)))
+                       If Not binder.WorkableDay(i) Then blocked += 1
+                       If milling.WorkableDay(i) Then open += 1
+                   Next
+                   Assert.Equal(30, blocked)
+                   Assert.True(open > 10)
+               End Sub)
+    End Sub
 End Class
