@@ -186,6 +186,10 @@ Partial Public Class ExpertSystem
     Private Sub evaluateDNAT(ByVal PP As ScheduleTemplate)
         Dim foundFirst As Boolean
         Dim d, a As Integer
+        ' Counted afresh, so a later report shows the same figures.
+        For a = 0 To PP.numActivity - 1
+            PP.Activity(a).DNAT = 0
+        Next a
         ' Loop on days
         For d = 0 To PP.Duration - 1
             foundFirst = False

@@ -339,11 +339,11 @@ Partial Public Class ExpertSystem
         End With
 
         ' The fallback name is the contract number when one is set, otherwise "NewProject".
-        If ProjectFileName = "" Then
+        If ProjectName = "" Then
             If SProj.ContractNo <> "" Then
-                ProjectFileName = SProj.ContractNo
+                ProjectName = SProj.ContractNo
             Else
-                ProjectFileName = "NewProject"
+                ProjectName = "NewProject"
             End If
         End If
 

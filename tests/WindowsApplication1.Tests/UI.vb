@@ -139,7 +139,12 @@ Friend Module UI
     End Function
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+        seen.RemoveWhere(Function(x) Not x.Visible)
+        For Each gone In firstSeen.Keys.Where(Function(x) Not x.Visible).ToList()
+            firstSeen.Remove(gone)
+        Next
+        Dim open = Application.OpenForms.Cast(Of Form)().ToList()
+        For Each f As Form In open
             If Not f.Visible OrElse seen.Contains(f) Then Continue For
             Dim handler As Action(Of Form) = Nothing
             SyncLock answers
