@@ -87,9 +87,11 @@ Partial Public Class ExpertSystem
             ' without resizing PL.Activity. That count must equal the one read at the top, or the
             ' workable-day loop runs past the array.
             ReadConstraints(PL, rd)
-            ' Calendar blocks for master activities follow the whole top-level workable-day block,
-            ' in activity order. Non-master activities contribute no lines.
-            For i = 0 To PL.numActivity - 1
+        End If
+        ' Calendar blocks for master activities follow the whole top-level workable-day block,
+        ' in activity order, whether or not the project calendar is defined. Non-master
+        ' activities contribute no lines.
+        For i = 0 To PL.numActivity - 1
                 If PL.Activity(i).MasterActivity Then
                     PL.Activity(i).Master.CalendarDefined = rd.ReadLine
                     If PL.Activity(i).Master.CalendarDefined Then
@@ -130,7 +132,6 @@ Partial Public Class ExpertSystem
 
                 End If
             Next
-        End If
         ' ReDim without Preserve discards any earlier crew assignments, leaving one empty slot per
         ' activity.
         ReDim PL.crewActivity(PL.numActivity - 1, 0)
@@ -227,8 +228,8 @@ Partial Public Class ExpertSystem
                 constrct = rd.ReadLine
                 For k = 0 To 99
                     If j + k <= Plan0.DimDuration Then
-                        ' A line shorter than the day range stores "" for the missing days.
-                        Plan0.Activity(i).ConstraintType(j + k) = Mid(constrct, k + 1, 1)
+                        ' One character a day, "0" plus the constraint's index, as the writer puts it.
+                        Plan0.Activity(i).ConstraintType(j + k) = AscW(Mid(constrct, k + 1, 1)) - 48
                     End If
                 Next k
             Next j

@@ -111,10 +111,9 @@ Partial Public Class ExpertSystem
                     Else
                         WorkString &= "0"
                     End If
-                    ' Each day's ConstraintType is appended as text. The constraint line lines up
-                    ' day for day with the work line only while every value prints as one
-                    ' character.
-                    ConstraintString &= Plan0.Activity(a).ConstraintType(c + b)
+                    ' Each day's ConstraintType is appended as one character, "0" plus the value, so
+                    ' the constraint line lines up day for day with the work line.
+                    ConstraintString &= ChrW(48 + Plan0.Activity(a).ConstraintType(c + b))
 NextLoop:
                 Next b
                 wn.WriteLine(WorkString)

@@ -5,7 +5,7 @@ Module Driver
     Sub Main(ByVal args As String())
         UI.Trace = True
         Dim t = System.Type.GetType("WindowsApplication1.Tests." & args(0))
-        For Each m In t.GetMethods().Where(Function(x) x.GetCustomAttributes(GetType(FactAttribute), False).Any())
+        For Each m In t.GetMethods().Where(Function(x) x.GetCustomAttributes(GetType(FactAttribute), False).Any() And (args.Length < 3 OrElse x.Name.Contains(args(2))))
             Try
                 m.Invoke(Activator.CreateInstance(t), Nothing)
                 Console.WriteLine("PASS " & m.Name)
