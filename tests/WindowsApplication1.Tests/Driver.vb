@@ -1,8 +1,23 @@
 ''' <summary>
-''' Runs one test class's facts outside the test runner: WindowsApplication1.Tests.exe ClassName.
+''' The test program's own start: "Exit FILE" opens the project, edits its route and exits through
+''' File > Exit, answering Yes to "Save Changes" (ExitTests runs it, since the program ends its
+''' process). "ClassName [seconds [fact]]" runs a test class's facts outside the test runner.
 ''' </summary>
 Module Driver
     Sub Main(ByVal args As String())
+        If args(0) = "Exit" Then
+            Dim es = SaveOpenTests.OpenProject(args(1))
+            UI.Run(Sub() es.ProjectInformationToolStripMenuItem.PerformClick())
+            UI.Pump()
+            UI.Run(Sub()
+                       UI.Forms.frmProjInfo.txtRoute.Text = "IL 9"
+                       UI.Forms.frmProjInfo.cmdOK.PerformClick()
+                   End Sub)
+            UI.Click("Yes")
+            UI.Run(Sub() es.ExitToolStripMenuItem.PerformClick())
+            ' Reached only when the program did not end.
+            Environment.Exit(3)
+        End If
         UI.Trace = True
         Dim t = System.Type.GetType("WindowsApplication1.Tests." & args(0))
         For Each m In t.GetMethods().Where(Function(x) x.GetCustomAttributes(GetType(FactAttribute), False).Any() And (args.Length < 3 OrElse x.Name.Contains(args(2))))
