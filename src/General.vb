@@ -1752,6 +1752,8 @@ Module General
             ToAct.Predecessors(iPred).LagCalendarDays = FromAct.Predecessors(iPred).LagCalendarDays
         Next iPred
         ToAct.PredString = FromAct.PredString
+        ' The master's sub-plan and calendar go with it, so a stage keeps them.
+        ToAct.Master = FromAct.Master
         ToAct.Master.ActivitySpecificConstraints = FromAct.Master.ActivitySpecificConstraints
         ToAct.MasterActivity = FromAct.MasterActivity
         ToAct.Master.numTemplateActivities = FromAct.Master.numTemplateActivities

@@ -252,6 +252,10 @@ Public Class frmNewProject
         ExpertSystem.BringToFront()
 
         If ExpertSystem.MultiStage = True Then
+            ' The MultiStage menu lists the stages; choosing one shows it.
+            For b = 0 To ExpertSystem.numStages - 1
+                ExpertSystem.MultiStageToolStripMenuItem.DropDownItems.Add(ExpertSystem.Stages(b).stageName, Nothing, AddressOf ExpertSystem.MultiStageSelected)
+            Next
             ExpertSystem.MSTemplate = True
             ExpertSystem.MSSelected(ExpertSystem.StageNo - 1, 0)
         End If

@@ -817,7 +817,8 @@ Public Class frmTemplate
             cmdAccept.Text = "Update"
             cmdAccept.Enabled = False
             Me.SendToBack()
-            frmNewProject.cmdOK.Enabled = True
+            ' A multi-stage project enables OK above, once every stage is reviewed.
+            If ExpertSystem.MultiStage = False Then frmNewProject.cmdOK.Enabled = True
         End If
         If FirstTime Then
             If MsgBox("Save Project?", vbYesNo, "Save") = vbYes Then

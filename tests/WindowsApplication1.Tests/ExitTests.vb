@@ -4,11 +4,13 @@ Public Class ExitTests
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "exit.esp")
         SaveOpenTests.SaveAs(CalendarTests.Scheduled(), path)
         Assert.Equal("US 45", IO.File.ReadAllLines(path)(3))
-        Dim exe = GetType(ExitTests).Assembly.Location
-        Dim run As New Diagnostics.ProcessStartInfo("mono", """" & exe & """ Exit """ & path & """") With {.UseShellExecute = False}
+        Dim exe = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WindowsApplication1.Tests.exe")
+        Dim run As New Diagnostics.ProcessStartInfo("mono", """" & exe & """ Exit """ & path & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         Using p = Diagnostics.Process.Start(run)
+            Dim errors = p.StandardError.ReadToEndAsync()
+            Dim output = p.StandardOutput.ReadToEnd()
             Assert.True(p.WaitForExit(120000))
-            Assert.Equal(0, p.ExitCode)
+            Assert.True(p.ExitCode = 0, output & errors.Result)
         End Using
         Assert.Equal("IL 9", IO.File.ReadAllLines(path)(3))
     End Sub
