@@ -54,6 +54,12 @@ Partial Public Class ExpertSystem
                 If Plan.Activity(i).MasterActivity = True Then
                     If i < 10 Then CurrentCalendar = "0" & Trim(i)
                     If i >= 10 Then CurrentCalendar = Trim(i)
+                    ' As the Master button does: the sub-schedule spans the project and starts ES days
+                    ' after its new start.
+                    Plan.Activity(i).Master.Plan.Duration = Plan.Duration
+                    Plan.Activity(i).Master.Plan.DimDuration = Plan.DimDuration
+                    Plan.Activity(i).Master.Plan.StartDate = DateAdd(DateInterval.Day, Plan.Activity(i).ES, Plan.StartDate)
+                    Plan.Activity(i).Master.StartDate = Plan.Activity(i).Master.Plan.StartDate
                     numPlotConstraints = Plan.Activity(i).Master.numConstraints
                     CopyConstraints(Plan.Activity(i).Master.Constraints, PlotConstraints, Plan.Activity(i).Master.numConstraints)
                     CopyPlan(Plan.Activity(i).Master.Plan, PlotPlan, True, 26)

@@ -86,7 +86,7 @@ Partial Public Class ExpertSystem
         ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
 
         ' Handles scroll wheel events after the schedule is instantiated
-        If VScrollBar1.Value > 0 Then
+        If Schedule Then
             ' A positive delta scrolls up one row and a negative one scrolls down one row.
             If e.Delta > 0 Then
                 If VScrollBar1.Value > 0 Then VScrollBar1.Value -= 1
