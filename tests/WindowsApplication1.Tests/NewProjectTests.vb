@@ -3,17 +3,22 @@ Public Class NewProjectTests
         Return Application.OpenForms.OfType(Of T)().Last()
     End Function
 
-    ''' <summary>
-    ''' New Project from the start form up to the project type: letting date, then Project
-    ''' Information with a county of the chosen district.
-    ''' </summary>
-    Friend Shared Sub StartNewProject(ByVal lettingIndex As Integer)
+    ''' <summary>A fresh run's start form, and New Project on it.</summary>
+    Friend Shared Sub NewProjectOnTheStartForm()
         UI.Fresh()
         UI.Run(Sub()
                    UI.Forms.frmCALTALIA.Show()
                    UI.Forms.frmCALTALIA.cmdNewProject.PerformClick()
                End Sub)
         UI.Pump()
+    End Sub
+
+    ''' <summary>
+    ''' New Project from the start form up to the project type: letting date, then Project
+    ''' Information with a county of the chosen district.
+    ''' </summary>
+    Friend Shared Sub StartNewProject(ByVal lettingIndex As Integer)
+        NewProjectOnTheStartForm()
         UI.Run(Sub()
                    UI.Forms.frmNewProject.cmbLettingDate.SelectedIndex = lettingIndex
                    UI.Forms.frmNewProject.cmdProjInfo.PerformClick()
@@ -64,6 +69,9 @@ Public Class NewProjectTests
                    Assert.True(np.cmbProjectType.Visible)
                    Assert.Equal("3/5/2027", np.cmbLettingDate.Text)
                    Assert.Equal("4/19/2027", np.txtStartDate.Text)
+                   np.txtDaysToAward.Text = "40"
+                   Assert.Equal("4/29/2027", np.txtStartDate.Text)
+                   np.txtDaysToAward.Text = "30"
                    Assert.Equal("C-100", UI.Forms.ExpertSystem.SProj.ContractNo)
                    Assert.Equal("County 55", UI.Forms.ExpertSystem.SProj.County)
                End Sub)

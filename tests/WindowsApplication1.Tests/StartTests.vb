@@ -1,12 +1,7 @@
 Public Class StartTests
     <Fact>
     Public Sub NewProjectOnTheStartFormOpensTheMainWindowAndTheNewProjectDialog()
-        UI.Fresh()
-        UI.Run(Sub()
-                   UI.Forms.frmCALTALIA.Show()
-                   UI.Forms.frmCALTALIA.cmdNewProject.PerformClick()
-               End Sub)
-        UI.Pump()
+        NewProjectTests.NewProjectOnTheStartForm()
         UI.Run(Sub()
                    Dim es = UI.Forms.ExpertSystem
                    Assert.Equal("NewProject", es.StartAction)
