@@ -139,7 +139,6 @@ Friend Module UI
     End Function
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
-        seen.RemoveWhere(Function(x) Not x.Visible)
         For Each gone In firstSeen.Keys.Where(Function(x) Not x.Visible).ToList()
             firstSeen.Remove(gone)
         Next
