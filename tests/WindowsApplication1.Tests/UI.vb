@@ -46,7 +46,7 @@ Friend Module UI
                             err = ex
                         End Try
                     End Sub)
-        If err IsNot Nothing Then Throw New Exception("On the UI thread: " & err.ToString(), err)
+        If err IsNot Nothing Then Throw New Exception("On the UI thread: " & err.ToString() & vbLf & "Dialogs: " & String.Join(vbLf, Log), err)
     End Sub
 
     Public Function Run(Of T)(ByVal fn As Func(Of T)) As T
@@ -154,10 +154,11 @@ Friend Module UI
             If Not firstSeen.ContainsKey(f) Then firstSeen(f) = DateTime.Now
             If DateTime.Now < firstSeen(f).AddMilliseconds(400) Then Continue For
             seen.Add(f)
-            Log.Add(f.GetType().Name & " """ & f.Text & """: " & String.Join(" | ", AllControls(f).Where(Function(c) TypeOf c Is Label).Select(Function(c) c.Text)))
+            Log.Add(DateTime.Now.ToString("mm:ss.fff") & " " & f.GetType().Name & " """ & f.Text & """: " & String.Join(" | ", AllControls(f).Where(Function(c) TypeOf c Is Label).Select(Function(c) c.Text)))
             If Trace Then Console.WriteLine(Log.Last())
             If handler Is Nothing Then
                 ' An unexpected dialog is closed, so the test fails instead of hanging.
+                Log.Add("  closed as unexpected")
                 f.Close()
             Else
                 SyncLock answers
@@ -185,6 +186,8 @@ Friend Module Raise
     End Sub
 
     Public Sub MouseDown(ByVal c As Control, Optional ByVal button As MouseButtons = MouseButtons.Left)
+        ' The pointer goes where a user's would be, since hover and leave handlers follow it.
+        Cursor.Position = c.PointToScreen(New Point(c.Width \ 2, c.Height \ 2))
         Invoke(c, "OnMouseDown", New MouseEventArgs(button, 1, 2, 2, 0))
     End Sub
 
