@@ -188,6 +188,10 @@ Friend Module Raise
     Public Sub MouseDown(ByVal c As Control, Optional ByVal button As MouseButtons = MouseButtons.Left)
         ' The pointer goes where a user's would be, since hover and leave handlers follow it.
         Cursor.Position = c.PointToScreen(New Point(c.Width \ 2, c.Height \ 2))
+        For i = 1 To 10
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Next
         Invoke(c, "OnMouseDown", New MouseEventArgs(button, 1, 2, 2, 0))
     End Sub
 
