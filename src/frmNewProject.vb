@@ -173,8 +173,8 @@ Public Class frmNewProject
 
 
             ' The last numNewCIs critical items fill the slots reserved after the file entries.
-            ' With 10 critical items and 2 new ones, items 8 and 9 go to numIDOTTypes and
-            ' numIDOTTypes + 1.
+            ' With 10 critical items and 2 new ones, items 8 and 9 go to numEVTAZOTypes and
+            ' numEVTAZOTypes + 1.
             For b = 0 To ExpertSystem.numNewCIs - 1
                 ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes + b).Name = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).Name
                 ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes + b).Unit = ExpertSystem.CriticalItems(ExpertSystem.numCriticalItems - ExpertSystem.numNewCIs + b).Unit
