@@ -100,8 +100,7 @@ Public Class CalendarTests
                    Dim southern = cal1.MinTemps(10)
                    ' Locate, then a click further north gives a colder site.
                    cal.cmdLocate.PerformClick()
-                   Dim click = GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-                   click.Invoke(cal.picMap, {New MouseEventArgs(MouseButtons.Left, 1, 20, 20, 0)})
+                   Raise.Invoke(cal.picMap, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 20, 20, 0))
                    Assert.True(es.SProj.ProjectLocation.Y < es.CountyGeography(54).YC)
                    Assert.True(es.SProj.ProjCalendar.MinTemps(10) < southern)
                    ' Add on the first temperature row adds its constraint to the list.

@@ -24,11 +24,10 @@ Public Class ScheduleViewTests
                    es.VScrollBar1.Value = 2
                    Assert.Equal("Earth Excava", Column(1)(0).Text)
                    es.VScrollBar1.Value = 0
-                   Dim wheel = GetType(Control).GetMethod("OnMouseWheel", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-                   wheel.Invoke(es, {New MouseEventArgs(MouseButtons.None, 0, 5, 5, -120)})
+                   Raise.Invoke(es, "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 5, 5, -120))
                    Assert.Equal(1, es.VScrollBar1.Value)
                    Assert.Equal("Tree Removal", Column(1)(0).Text)
-                   wheel.Invoke(es, {New MouseEventArgs(MouseButtons.None, 0, 5, 5, 120)})
+                   Raise.Invoke(es, "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 5, 5, 120))
                    Assert.Equal(0, es.VScrollBar1.Value)
                End Sub)
     End Sub
@@ -51,7 +50,7 @@ Public Class ScheduleViewTests
                    Assert.Equal(8, es.PlotPlan.numActivity)
                    Assert.Equal(subFinish, es.Plan.Activity(3).Master.FinishDate)
                    ' Hovering over a master shows its sub-schedule.
-                   GetType(Control).GetMethod("OnMouseHover", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(Column(1)(3), {EventArgs.Empty})
+                   Raise.Invoke(Column(1)(3), "OnMouseHover", EventArgs.Empty)
                    Assert.True(es.grbMaster.Visible)
                    Assert.Contains("Pipe Culverts", es.grbMaster.Controls.OfType(Of Label)().Select(Function(l) l.Text))
                End Sub)

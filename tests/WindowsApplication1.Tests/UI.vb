@@ -181,7 +181,8 @@ End Module
 
 ''' <summary>Raises a control's protected mouse and focus events, as a user's click or Tab does.</summary>
 Friend Module Raise
-    Private Sub Invoke(ByVal c As Control, ByVal method As String, ByVal args As EventArgs)
+    ''' <summary>Calls the control's protected On... method, such as OnMouseWheel.</summary>
+    Public Sub Invoke(ByVal c As Control, ByVal method As String, ByVal args As EventArgs)
         GetType(Control).GetMethod(method, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, {args})
     End Sub
 
