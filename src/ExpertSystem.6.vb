@@ -236,9 +236,15 @@ Partial Public Class ExpertSystem
                 ReDim Preserve Plan.Resource(SProj.numTemplateResources - 1)
                 ReDim Preserve Plan.Temperatures(SProj.numTemplateActivities - 1)
                 ' The slot added by ReDim Preserve has no day arrays yet. They are sized here,
-                ' before the shift copies into it.
+                ' before the shift copies into it. A row added last is not reached by the shift,
+                ' so it takes the days of the activity above it, as a row added in the middle
+                ' keeps those of the slot it takes.
                 ReDim Plan.Activity(SProj.numTemplateActivities - 1).WorkableDay(0 To Plan.DimDuration)
                 ReDim Plan.Activity(SProj.numTemplateActivities - 1).ConstraintType(0 To Plan.DimDuration)
+                If addedAct = SProj.numTemplateActivities - 1 Then
+                    Plan.Activity(addedAct).WorkableDay = Plan.Activity(addedAct - 1).WorkableDay.Clone
+                    Plan.Activity(addedAct).ConstraintType = Plan.Activity(addedAct - 1).ConstraintType.Clone
+                End If
 
                 ' This shifts activities down one slot, working from the end backwards, so each
                 ' copy reads a slot that has not yet been overwritten. Going forward would copy

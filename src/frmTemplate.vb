@@ -559,8 +559,11 @@ Public Class frmTemplate
             ExpertSystem.numCriticalItems += 1
         End If
         ' The new activity's predecessor is its own index, which is the number shown on the row
-        ' above it.
+        ' above it. The quantity and alias copied from the shifted row are not its own.
         TAs(1, newActNo) = newActNo
+        TAs(2, newActNo) = Nothing
+        TAs(4, newActNo) = ""
+        TAs(5, newActNo) = ""
         ' Keeps this row's quantity and production editable in Update mode until the next
         ' successful Accept.
         dontDisable = newActNo

@@ -116,4 +116,37 @@ Public Class TemplateTests
                    Assert.True(es.Plan.Activity(4).ES < before)
                End Sub)
     End Sub
+
+    <Fact>
+    Public Sub RowsAddedInUpdateModeAreScheduledUnderTheirOwnNames()
+        Dim t = Review("Resurfacing")
+        UI.Enter("Cold Milling 2in")
+        UI.Run(Sub()
+                   Raise.MouseDown(Row(t, 1), MouseButtons.Right)
+                   t.cmdAccept.PerformClick()
+               End Sub)
+        NewProjectTests.Schedule()
+        UI.Run(Sub()
+                   Dim es = UI.Forms.ExpertSystem
+                   ' Below the last row: the new activity gets working days and follows the last one.
+                   AddDelete(t, 4, 2)
+                   Choose(t, "Seeding")
+                   Dim qty = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Left = t.Label4a.Left).OrderBy(Function(b) b.Top).ElementAt(5)
+                   qty.Text = "12"
+                   Raise.Leave(qty)
+                   t.cmdAccept.PerformClick()
+                   Assert.Equal("Seeding", es.Plan.Activity(5).Name)
+                   Assert.True(es.Plan.Activity(5).ES >= es.Plan.Activity(4).EF)
+                   Assert.True(es.Plan.Activity(5).WorkableDay(es.Plan.Activity(5).ES))
+                   ' Beside a renamed row: the new row shows its own item, with no quantity.
+                   AddDelete(t, 1, 2)
+                   Choose(t, "Seeding")
+                   Assert.Equal("Seeding", Row(t, 2).Text)
+                   Assert.Equal("", TA(t, 2, 2) & TA(t, 4, 2) & TA(t, 5, 2))
+                   Assert.Equal("Cold Milling 2in", Row(t, 1).Text)
+                   t.cmdAccept.PerformClick()
+                   Assert.Equal("Seeding", es.Plan.Activity(2).Name)
+                   Assert.Equal("", es.Plan.Activity(2).PseudoNym)
+               End Sub)
+    End Sub
 End Class

@@ -35,17 +35,21 @@ Friend Module UI
         ready.WaitOne()
     End Sub
 
-    ''' <summary>Runs the action on the UI thread and waits for it; its exception is rethrown.</summary>
+    ''' <summary>
+    ''' Runs the action on the UI thread and waits for it; its exception is rethrown. An action
+    ''' that has not ended after two minutes fails the test, since the program hangs.
+    ''' </summary>
     Public Sub Run(ByVal action As Action)
         Start()
         Dim err As Exception = Nothing
-        host.Invoke(Sub()
-                        Try
-                            action()
-                        Catch ex As Exception
-                            err = ex
-                        End Try
-                    End Sub)
+        Dim done = host.BeginInvoke(Sub()
+                                        Try
+                                            action()
+                                        Catch ex As Exception
+                                            err = ex
+                                        End Try
+                                    End Sub)
+        If Not done.AsyncWaitHandle.WaitOne(120000) Then Throw New TimeoutException("The program hangs." & vbLf & "Dialogs: " & String.Join(vbLf, Log))
         If err IsNot Nothing Then Throw New Exception("On the UI thread: " & err.ToString() & vbLf & "Dialogs: " & String.Join(vbLf, Log), err)
     End Sub
 
