@@ -244,6 +244,7 @@ Partial Public Class ExpertSystem
             ' ProjectName is the text between the last backslash and the last dot. For
             ' "C:\Jobs\Route9.esp", j=8 and k=15, so Mid(s, 9, 6) gives "Route9".
             ProjectName = Mid(SaveFile.FileName, j + 1, k - j - 1)
+            ProjectFileName = SaveFile.FileName
             SaveProject(file2)
         End If
 

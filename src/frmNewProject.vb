@@ -698,9 +698,11 @@ Public Class frmNewProject
             findLabel(Me, "Scheduler", "Scheduler: " & ExpertSystem.SProj.Scheduler)
         End If
         If ExpertSystem.StartAction = "OpenProject" Then
-            ' The plan read from the file stays: the type is shown without its selection handler.
+            ' The plan read from the file stays: the type is shown without its selection handler,
+            ' and only its template number is taken, as the handler takes it.
             RemoveHandler cmbProjectType.SelectedIndexChanged, AddressOf cmbProjectType_SelectedIndexChanged
             cmbProjectType.Text = ExpertSystem.SProj.ProjectType
+            ExpertSystem.TemplateNo = cmbProjectType.SelectedIndex
             AddHandler cmbProjectType.SelectedIndexChanged, AddressOf cmbProjectType_SelectedIndexChanged
             cmdOK.Enabled = True
         End If

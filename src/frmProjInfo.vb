@@ -95,7 +95,6 @@ Public Class frmProjInfo
             ExpertSystem.NewProjectOpen = False
             frmNewProject.Show()
         End If
-        frmNewProject.Show()
         Me.Close()
 
     End Sub

@@ -1,12 +1,13 @@
 ''' <summary>
-''' The test program's own start: "Exit FILE" opens the project, edits its route and exits through
-''' File > Exit, answering Yes to "Save Changes" (ExitTests runs it, since the program ends its
-''' process). "ClassName [seconds [fact]]" runs a test class's facts outside the test runner.
+''' The test program's own start: "Exit FILE COPY" opens the project, saves it as COPY, edits its
+''' route and exits through File > Exit, answering Yes to "Save Changes" (ExitTests runs it, since
+''' the program ends its process). "ClassName [seconds [fact]]" runs a test class's facts outside the test runner.
 ''' </summary>
 Module Driver
     Sub Main(ByVal args As String())
         If args(0) = "Exit" Then
             Dim es = SaveOpenTests.OpenProject(args(1))
+            SaveOpenTests.SaveAs(es, args(2))
             UI.Run(Sub() es.ProjectInformationToolStripMenuItem.PerformClick())
             UI.Pump()
             UI.Run(Sub()

@@ -21,5 +21,14 @@ Public Class ProjectInformationTests
                    Assert.Equal("J. Doe", sp.Scheduler)
                    Assert.Equal("C-100", sp.ContractNo)
                End Sub)
+        ' Cancel goes back to the schedule.
+        UI.Run(Sub() UI.Forms.ExpertSystem.ProjectInformationToolStripMenuItem.PerformClick())
+        UI.Pump()
+        UI.Run(Sub() UI.Forms.frmProjInfo.cmdCancel.PerformClick())
+        UI.Pump()
+        UI.Run(Sub()
+                   Assert.False(Application.OpenForms.OfType(Of frmNewProject)().Any(Function(f) f.Visible))
+                   Assert.Equal(5, UI.Forms.ExpertSystem.Plan.numActivity)
+               End Sub)
     End Sub
 End Class
