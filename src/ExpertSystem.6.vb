@@ -32,7 +32,8 @@ Partial Public Class ExpertSystem
         'set up plan in tabular form
         Plan.Name = SProj.RouteNo & " " & SProj.Description
         Plan.StartDate = SProj.StartDate
-        PlotPlan.StartDate = Plan.StartDate
+        ' A master's sub-plan keeps the start its caller gave it.
+        If CurrentCalendar = "SProj" Then PlotPlan.StartDate = Plan.StartDate
         Plan.FinishDate = SProj.FinishDate
         ' Both ends are counted. A start on the 1st and a finish on the 3rd give a Duration of 3.
         Plan.Duration = DateDiff(DateInterval.Day, Plan.StartDate, Plan.FinishDate) + 1
@@ -993,7 +994,8 @@ Partial Public Class ExpertSystem
             ScheduleStream.Close()
         End If
 
-        SProj.FinishDate = PlotPlan.FinishDate
+        ' Only the project-level plan gives the project its finish.
+        If CurrentCalendar = "SProj" Then SProj.FinishDate = PlotPlan.FinishDate
 
         ' With no calendar defined, the calendar editor is opened. For later stages it is saved
         ' and closed automatically, and the loops below pump messages while waiting on the open

@@ -130,7 +130,8 @@ Partial Public Class frmEditCalendar
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click
         'Close the current form
         If Changed = True Or Not InitialSave Then
-            If MsgBox("Save Changes?", MsgBoxStyle.YesNo, "Changes were made.") = MsgBoxResult.Yes Then SaveCalendar(ExpertSystem.SProj, ExpertSystem.PlotPlan, ExpertSystem.Plan, ExpertSystem.PlotConstraints, ExpertSystem.numPlotConstraints)
+            ' Yes saves as the Save button does, so a stage also keeps the saved calendar.
+            If MsgBox("Save Changes?", MsgBoxStyle.YesNo, "Changes were made.") = MsgBoxResult.Yes Then cmdSave_Click(sender, e)
         End If
         ' The stage number is restored before the refresh, so the schedule is redrawn for this
         ' form's stage.

@@ -26,13 +26,15 @@ Public Class MultiStageTests
                    ReviewStage(np, 1, "Reconstruction")
                    Assert.True(np.cmdOK.Enabled)
                End Sub)
-        ' Stage 1 opens the calendar editor; stage 2's master asks for its repeats.
-        UI.WhenForm(Function(f) TypeOf f Is frmEditCalendar, Sub(f)
-                                                                 CType(f, frmEditCalendar).cmdSave.PerformClick()
-                                                                 CType(f, frmEditCalendar).cmdClose.PerformClick()
-                                                             End Sub)
+        ' Stage 1 opens the calendar editor, and Close saves it; stage 2's master asks for its
+        ' repeats; the project is saved at the end of OK.
+        UI.WhenForm(Function(f) TypeOf f Is frmEditCalendar, Sub(f) CType(f, frmEditCalendar).cmdClose.PerformClick())
+        UI.Click("Yes")
         UI.Enter("2")
-        UI.Click("No")
+        Dim atOK = IO.Path.Combine(IO.Path.GetTempPath(), "stagesok.esp")
+        IO.File.Delete(atOK)
+        UI.Click("Yes")
+        UI.Enter(atOK, "Save")
         UI.Run(Sub() UI.Forms.frmNewProject.cmdOK.PerformClick())
         Dim es = UI.Run(Function() UI.Forms.ExpertSystem)
         UI.Run(Sub()
@@ -53,6 +55,11 @@ Public Class MultiStageTests
                End Sub)
         Dim path = IO.Path.Combine(IO.Path.GetTempPath(), "stages.esp")
         SaveOpenTests.SaveAs(es, path)
+        ' The file saved at the end of OK already holds every stage as scheduled. Only a stage
+        ' plan's length, the line before its 3653-day array size, follows how often it was refreshed.
+        Dim viewed = IO.File.ReadAllLines(path), saved = IO.File.ReadAllLines(atOK)
+        Assert.Equal(viewed.Length, saved.Length)
+        Assert.All(Enumerable.Range(0, viewed.Length).Where(Function(i) viewed(i) <> saved(i)), Sub(i) Assert.Equal("3653", viewed(i + 1)))
         Dim starts = UI.Run(Function() es.Stages.Take(2).Select(Function(s) s.SProj.StartDate & " " & s.SProj.FinishDate & " " & s.Plan.numActivity).ToArray())
         Dim opened = SaveOpenTests.OpenProject(path)
         UI.Run(Sub()

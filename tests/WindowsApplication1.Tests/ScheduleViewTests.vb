@@ -35,10 +35,22 @@ Public Class ScheduleViewTests
     <Fact>
     Public Sub MasterRowsDrillDownAndBackUp()
         Reconstruction()
+        Dim projectFinish = UI.Run(Function() es.SProj.FinishDate)
+        ' The master's own calendar opens; Close saves it.
+        UI.WhenForm(Function(f) TypeOf f Is frmEditCalendar, Sub(f) CType(f, frmEditCalendar).cmdClose.PerformClick())
+        UI.Click("Yes")
         UI.Run(Sub()
                    Dim master = Column(1)(3)
                    Assert.Equal("Master", master.Text)
                    Raise.MouseDown(master)
+               End Sub)
+        UI.Pump(2000)
+        UI.Run(Sub()
+                   ' The sub-schedule starts with its master, and the project keeps its finish.
+                   Assert.Equal(0, UI.Pending())
+                   Assert.Equal(DateAdd(DateInterval.Day, es.Plan.Activity(3).ES, es.Plan.StartDate), es.PlotPlan.StartDate)
+                   Assert.True(es.PlotPlan.FinishDate > es.PlotPlan.StartDate)
+                   Assert.Equal(projectFinish, es.SProj.FinishDate)
                    Assert.Equal(1, es.CurrentLevel)
                    Assert.Equal(4, es.PlotPlan.numActivity)
                    Assert.Equal("Pipe Culverts", es.PlotPlan.Activity(2).Name)
@@ -49,6 +61,7 @@ Public Class ScheduleViewTests
                    Assert.Equal(0, es.CurrentLevel)
                    Assert.Equal(8, es.PlotPlan.numActivity)
                    Assert.Equal(subFinish, es.Plan.Activity(3).Master.FinishDate)
+                   Assert.Equal(subFinish, es.Plan.Activity(3).FinishDate)
                    ' Hovering over a master shows its sub-schedule.
                    Raise.Invoke(Column(1)(3), "OnMouseHover", EventArgs.Empty)
                    Assert.True(es.grbMaster.Visible)
