@@ -3,6 +3,14 @@ Public Class TemplateTests
         Return t.Controls.OfType(Of Button)().Where(Function(b) b.Width = 350).OrderBy(Function(b) b.Top).ElementAt(i)
     End Function
 
+    Private Shared Function Predecessors(ByVal t As frmTemplate, ByVal i As Integer) As TextBox
+        Return t.Controls.OfType(Of TextBox)().Where(Function(b) b.Width = 140).OrderBy(Function(b) b.Top).ElementAt(i)
+    End Function
+
+    Private Shared Function Quantity(ByVal t As frmTemplate, ByVal i As Integer) As TextBox
+        Return t.Controls.OfType(Of TextBox)().Where(Function(b) b.Left = t.Label4a.Left).OrderBy(Function(b) b.Top).ElementAt(i)
+    End Function
+
     Private Shared Function TA(ByVal t As frmTemplate, ByVal column As Integer, ByVal index As Integer) As String
         Return t.TAs(column, index)
     End Function
@@ -70,10 +78,10 @@ Public Class TemplateTests
         UI.Run(Sub()
                    Assert.Equal("Cold Milling", TA(t, 4, 1))
                    ' Predecessors and quantity.
-                   Dim pred = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Width = 140).OrderBy(Function(b) b.Top).ElementAt(2)
+                   Dim pred = Predecessors(t, 2)
                    pred.Text = "1, 2s"
                    Assert.Equal("1,2S", TA(t, 1, 2).Replace(" ", ""))
-                   Dim qty = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Left = t.Label4a.Left).OrderBy(Function(b) b.Top).ElementAt(2)
+                   Dim qty = Quantity(t, 2)
                    qty.Text = "4000"
                    Raise.Leave(qty)
                    Assert.Equal("4000", TA(t, 2, 2))
@@ -86,7 +94,7 @@ Public Class TemplateTests
     Public Sub ProductionFollowsTheRateSourceAndUpdateReschedules()
         Dim t = Review("Resurfacing")
         UI.Run(Sub()
-                   Dim qty = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Left = t.Label4a.Left).OrderBy(Function(b) b.Top).ElementAt(2)
+                   Dim qty = Quantity(t, 2)
                    qty.Text = "4000"
                    Raise.Leave(qty)
                    t.chkCalcProd.Checked = True
@@ -108,7 +116,7 @@ Public Class TemplateTests
                    Assert.Equal(3, es.Plan.Activity(2).Duration)
                    Dim before = es.Plan.Activity(4).ES
                    Assert.Equal(es.Plan.Activity(3).EF, before)
-                   Dim pred = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Width = 140).OrderBy(Function(b) b.Top).ElementAt(4)
+                   Dim pred = Predecessors(t, 4)
                    pred.Text = "3"
                    Assert.True(t.cmdAccept.Enabled)
                    t.cmdAccept.PerformClick()
@@ -131,7 +139,7 @@ Public Class TemplateTests
                    ' Below the last row: the new activity gets working days and follows the last one.
                    AddDelete(t, 4, 2)
                    Choose(t, "Seeding")
-                   Dim qty = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Left = t.Label4a.Left).OrderBy(Function(b) b.Top).ElementAt(5)
+                   Dim qty = Quantity(t, 5)
                    qty.Text = "12"
                    Raise.Leave(qty)
                    t.cmdAccept.PerformClick()
