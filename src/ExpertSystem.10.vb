@@ -275,7 +275,7 @@ Partial Public Class ExpertSystem
                     Mon = Mon + 1
                     WorkDay = WorkDay + General.WorkingDaysPerMonth(Mon)
                 Loop
-                nDays = CalDay + 1 - StartDay
+                nDays = CalDay
                 WorkDay = CInt(WorkDay + Round(nDays * General.WorkingDaysPerMonth(CalMonth) / General.CalendarDaysPerMonth(CalMonth)))
             End If
         Else
@@ -283,7 +283,7 @@ Partial Public Class ExpertSystem
             WorkDay = CInt(Round(nDays * General.WorkingDaysPerMonth(StartMonth) / General.CalendarDaysPerMonth(StartMonth)))
             Mon = StartMonth
             Yr = StartYear
-            Do While Yr < CalYear Or Mon + 1 < CalMonth Or Mon = 12
+            Do While Yr * 12 + Mon + 1 < CalYear * 12 + CalMonth
                 incrMonth(Mon, Yr)
                 WorkDay = WorkDay + General.WorkingDaysPerMonth(Mon)
             Loop
@@ -291,7 +291,7 @@ Partial Public Class ExpertSystem
             If CalDay = 1 Then
                 WorkDay = WorkDay + 1
             Else
-                nDays = CalDay + 1 - StartDay
+                nDays = CalDay
                 WorkDay = CInt(WorkDay + Round(nDays * General.WorkingDaysPerMonth(CalMonth) / General.CalendarDaysPerMonth(CalMonth)))
             End If
         End If

@@ -46,9 +46,10 @@ Partial Public Class ExpertSystem
                         Console.WriteLine(reader1("ContractNbr").ToString & "," & reader1("PayItemNbr").ToString & "," & reader1("PayItem").ToString & "," & reader1("DqDate").ToString & "," & _
                             reader1("DiaryDate").ToString & "," & reader1("ControllingItem").ToString & "," & reader1("WRParagraph").ToString & "," & reader1("DqQuantity").ToString)
                         ' The file's column order differs from the console line. Readers of the
-                        ' CSV depend on this order.
-                        dataWriter.WriteLine(reader1("ContractNbr").ToString & "," & reader1("ControllingItem").ToString & "," & reader1("PayItemNbr").ToString & "," & reader1("PayItem").ToString & "," & _
-                            reader1("DqDate").ToString & "," & reader1("DiaryDate").ToString & "," & reader1("DqQuantity").ToString & "," & reader1("WRParagraph").ToString)
+                        ' CSV depend on this order, so commas in the text fields become spaces, as
+                        ' in ControllingItemsN.csv.
+                        dataWriter.WriteLine(reader1("ContractNbr").ToString & "," & reader1("ControllingItem").ToString.Replace(",", " ") & "," & reader1("PayItemNbr").ToString & "," & reader1("PayItem").ToString.Replace(",", " ") & "," & _
+                            reader1("DqDate").ToString & "," & reader1("DiaryDate").ToString & "," & reader1("DqQuantity").ToString & "," & reader1("WRParagraph").ToString.Replace(",", " "))
                     Loop   ' repeat until there are no more records to add
                 End If
                 connection1.Close()
@@ -163,11 +164,9 @@ Partial Public Class ExpertSystem
             ' Because the arithmetic is Double, equal points give Infinity or NaN instead of an
             ' exception.
             digScale = Val(txtDist.Text) / Math.Sqrt((((P2.X - P1.X) ^ 2) + ((P2.Y - P1.Y) ^ 2)))
-            ' The label changes before the next test, so the CLElev branch also runs in this same
-            ' click and reads the same txtDist value.
+            ' The label changes to the next step, which the next click runs with its own value.
             cmdScale.Text = "CLElev"
-        End If
-        If cmdScale.Text = "CLElev" Then
+        ElseIf cmdScale.Text = "CLElev" Then
             clElev = Val(txtDist.Text)
         End If
 

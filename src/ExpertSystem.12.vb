@@ -37,9 +37,8 @@ Partial Public Class ExpertSystem
         Act0.Master.isSeries = checkSeries(Act0.Name)
         If NewProject Then
             Act0.Master.numRepeats = 0
-            ' Names ending in "- Single" get one repeat without asking. Mid needs a start of at
-            ' least 1, so the name must be at least 8 characters long.
-            If Mid(Act0.Name, Len(Act0.Name) - 7, 8) = "- Single" Then
+            ' Names ending in "- Single" get one repeat without asking.
+            If Microsoft.VisualBasic.Right(Act0.Name, 8) = "- Single" Then
                 Act0.Master.numRepeats = 1
             Else
                 ' Stays True only while the repeat-count prompt below is open.
@@ -74,9 +73,10 @@ Partial Public Class ExpertSystem
                 ReDim Act0.Master.Plan.Activity(j).ConstraintType(Plan.DimDuration)
                 Act0.Master.Plan.Activity(j).Duration = 1
                 If CashFlow Then
-                    Act0.Master.Plan.Activity(j).Quantity = TemplateLibrary(Act0.Master.TemplateNo).Duration(j)
-                    Act0.Master.Plan.Activity(j).Units = TemplateLibrary(Act0.Master.TemplateNo).Cost(j)
-                    Act0.Master.Plan.Activity(j).Production = TemplateLibrary(Act0.Master.TemplateNo).Price(j)
+                    ' The template holds one copy, so every copy reads its template activity.
+                    Act0.Master.Plan.Activity(j).Quantity = TemplateLibrary(Act0.Master.TemplateNo).Duration(j Mod Act0.Master.numTemplateActivities)
+                    Act0.Master.Plan.Activity(j).Units = TemplateLibrary(Act0.Master.TemplateNo).Cost(j Mod Act0.Master.numTemplateActivities)
+                    Act0.Master.Plan.Activity(j).Production = TemplateLibrary(Act0.Master.TemplateNo).Price(j Mod Act0.Master.numTemplateActivities)
                 End If
                 Act0.Master.Plan.Activity(j).LinkSimilar = True
                 Act0.Master.Plan.Activity(j).numCoTAs = Act0.Master.numTemplateActivities
@@ -235,7 +235,7 @@ Partial Public Class ExpertSystem
                 If LF1 > 0 And AlreadyMoved = False Then
                     If PlotPlan.Activity(ActNo).WorkableDay(LF1 - 1) Then FoundOpenDay = True
                 End If
-            Loop While (Predecessor = ActNo And PlotPlan.Activity(ActNo).RepeatNo <> 0 Or PlotPlan.Activity(Predecessor).EF < LF1) And PlotPlan.Activity(ActNo).WorkableDay(LF1) = 0 And LF1 > 0 And FoundOpenDay = False
+            Loop While (Predecessor = ActNo And PlotPlan.Activity(ActNo).RepeatNo = 0 Or PlotPlan.Activity(Predecessor).EF < LF1) And PlotPlan.Activity(ActNo).WorkableDay(LF1) = 0 And LF1 > 0 And FoundOpenDay = False
         End If
     End Function
     ''' <summary>
@@ -461,8 +461,11 @@ Partial Public Class ExpertSystem
                     k = k + 1
                     If Mid(Plan.Activity(i).Notes, j, 1) = " " Then m = j
                     If k > 78 Then
+                        ' A run with no space since p is cut where it stands, and loses no character.
+                        If m < p Then m = j
                         myStreamWriter.WriteLine(Mid(Plan.Activity(i).Notes, p, m - p))
                         j = m + 1
+                        If Mid(Plan.Activity(i).Notes, m, 1) <> " " Then j = m
                         p = j
                         k = 0
                     End If

@@ -151,7 +151,7 @@ Partial Public Class ExpertSystem
                         ' split. Example: total 1000, rate 0.5, TaxRate 0.1, prior 400, now 700
                         ' gives (500-400)*0.9 + (700-500) = 290.
                         If CumPrice > AnnualInterestRate * MovingTotalPrice And TotalPrice < AnnualInterestRate * MovingTotalPrice Then Deposit = (AnnualInterestRate * MovingTotalPrice - TotalPrice) * (1 - TaxRate) + (CumPrice - AnnualInterestRate * MovingTotalPrice)
-                        If TotalPrice > AnnualInterestRate * MovingTotalPrice Then Deposit = BillPrice
+                        If TotalPrice >= AnnualInterestRate * MovingTotalPrice Then Deposit = BillPrice
                         TotalPrice = CumPrice
                         PayDay = DateAdd(DateInterval.Day, PayDelay, DateAdd(DateInterval.Day, i, Plan.StartDate))
                     End If
@@ -165,7 +165,7 @@ Partial Public Class ExpertSystem
             Next i
             ' The unbilled remainder is billed the day after the project ends, and the unpaid
             ' remainder arrives PayDelay days later, so the totals match MovingTotalPrice.
-            WorkingCapitol(Plan.ProjectCalendarDays) = MovingTotalPrice - TotalPrice
+            WorkingCapitol(Plan.ProjectCalendarDays) += MovingTotalPrice - TotalPrice
             DepositPayments(Plan.ProjectCalendarDays + PayDelay) = MovingTotalPrice - CumPayments
             'Write out headers 
             WC = New FileStream("C:\ExpertSystem\CashFlow.csv", FileMode.Create, FileAccess.Write, FileShare.None)

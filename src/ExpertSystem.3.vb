@@ -101,6 +101,8 @@ Partial Public Class ExpertSystem
                         End If
                     Else
                         Sta = Plan.crewActivity(SelectedActivity, SelectedCrewActivity).StationA
+                        ' A start station alone bounds no area, so no outline is stored.
+                        Plan.crewActivity(SelectedActivity, SelectedCrewActivity).numPolyPts = 0
                     End If
                 End If
             Next
@@ -142,8 +144,10 @@ Partial Public Class ExpertSystem
         End If
 
         ' Calibration takes two clicks. Each click ties an image pixel to the station and offset
-        ' typed in the text boxes.
-        If mapPlot Then
+        ' typed in the text boxes, which must hold numbers.
+        If mapPlot And Not (IsNumeric(txtStation100.Text) And IsNumeric(txtStationDec.Text) And IsNumeric(txtOffset.Text)) Then
+            MsgBox("Enter the station and offset as numbers, then click the point again.", , "Calibration")
+        ElseIf mapPlot Then
             Dim Dist As Double
             index = cmbPictFileName.SelectedIndex
             If MapP1 Then
@@ -152,7 +156,7 @@ Partial Public Class ExpertSystem
                 plotMaps(index).Point1.Station100 = CLng(txtStation100.Text)
                 plotMaps(index).Point1.StationDec = CDbl(txtStationDec.Text)
                 ' The station is hundreds times 100 plus the decimal part: 12 and 34.5 give
-                ' 1234.5. CLng and CDbl throw on non-numeric text.
+                ' 1234.5.
                 plotMaps(index).Point1.Station = plotMaps(index).Point1.Station100 * 100.0 + plotMaps(index).Point1.StationDec
                 plotMaps(index).Point1.Offset = CDbl(txtOffset.Text)
                 Call FromStaOffCoords(COGO(0), plotMaps(index).Point1.Station, plotMaps(index).Point1.Offset, plotMaps(index).Point1.Easting, plotMaps(index).Point1.Northing, Dist)

@@ -86,7 +86,7 @@ Partial Public Class ExpertSystem
 
 
                 ReDim Plan.Activity(SProj.numTemplateActivities - 1)
-                ReDim Plan.Resource(SProj.numTemplateResources - 1)
+                ReDim Preserve Plan.Resource(SProj.numTemplateResources - 1)
                 ReDim Plan.Temperatures(SProj.numTemplateActivities - 1)
 
                 For i = 0 To SProj.numTemplateActivities - 1
@@ -411,11 +411,11 @@ Partial Public Class ExpertSystem
                                 PlotPlan.Activity(i).ES = PlotPlan.Activity(PlotPlan.Activity(i).Predecessors(j).predActivity).ES
                                 ' Example: the predecessor has ES 10, the lag is 2, and days 10
                                 ' and 11 are both workable. ES becomes 12, or later if day 12 is
-                                ' not workable for this activity.
-                                Do
+                                ' not workable for this activity. A lag of 0 keeps the predecessor's ES.
+                                Do Until countLag >= PlotPlan.Activity(i).Predecessors(j).Lag
                                     If PlotPlan.Activity(PlotPlan.Activity(i).Predecessors(j).predActivity).WorkableDay(PlotPlan.Activity(i).ES) = True Then countLag += 1
                                     PlotPlan.Activity(i).ES += 1
-                                Loop Until countLag >= PlotPlan.Activity(i).Predecessors(j).Lag
+                                Loop
 
                                 ' This needs a workable day for the successor at or after this
                                 ' point, within the day array.
@@ -624,12 +624,12 @@ Partial Public Class ExpertSystem
 
                 EF = 0
                 ' This recount overrides the sum above. A day counts when any activity spans it
-                ' (ES through EF inclusive) and that activity can work on it. The range is days 0
-                ' to ProjectEF minus 1.
+                ' (ES up to EF, which is one past its last day) and that activity can work on it.
+                ' The range is days 0 to ProjectEF minus 1.
                 For i = 0 To PlotPlan.ProjectEF - 1
                     found = False
                     For j = 0 To PlotPlan.numActivity - 1
-                        If PlotPlan.Activity(j).ES <= i And PlotPlan.Activity(j).EF >= i And PlotPlan.Activity(j).WorkableDay(i) = True Then found = True
+                        If PlotPlan.Activity(j).ES <= i And PlotPlan.Activity(j).EF > i And PlotPlan.Activity(j).WorkableDay(i) = True Then found = True
                     Next
                     If found = True Then EF = EF + 1
                 Next i

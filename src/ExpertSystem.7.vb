@@ -493,6 +493,7 @@ Partial Public Class ExpertSystem
         ' File k goes to plotMaps(k - 72), so combo item n and plotMaps(n) refer to the same file.
         ' OpenPictureFile relies on that match.
         Dim k As Integer = 72
+        cmbPictFileName.Items.Clear()
         Do
             cmbPictFileName.Items.Add(k)
             plotMaps(k - 72).FileName = "C:\ExpertSystem\HCPTIFFS\073004-72068-006-595-0" + CStr(k) + "-11x17.tif"

@@ -156,6 +156,8 @@ NextLoop:
 
       ProjectName = Mid(OpenFile.FileName, Start + 1, RG2 - Start - 1)
       VersionNo = "1.0"
+      MultiStage = False
+      numStages = 0
       SProj.ContractNo = SReader.ReadLine
       ' A first line starting with "Version" is a format header, so "Version 2.0" gives VersionNo
       ' "2.0". Without it the file is treated as 1.0 and this line is the contract number.
@@ -218,7 +220,8 @@ NextLoop:
       frmProjInfo.Text = "Open Project"
       frmProjInfo.Show()
       frmProjInfo.BringToFront()
-    Else
+    ElseIf Plan.numActivity = 0 Then
+      ' Cancelled with no project open (Open Project on the start form): the program ends.
       End
     End If
 

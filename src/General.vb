@@ -575,7 +575,7 @@ Module General
                         Else
                             Offset = Math.Sqrt((X - x0) ^ 2 + (Y - y0) ^ 2) - Radius
                             If AngleC > EndAngle Then Station = Model.HSegment(currHSeg).Station + (AngleC - EndAngle) * Radius
-                            If AngleC < BeginAngle Then Station = Model.HSegment(currHSeg).Station + (AngleC - EndAngle - 2 * Math.PI) * Radius
+                            If AngleC < BeginAngle Then Station = Model.HSegment(currHSeg).Station + (AngleC - EndAngle + 2 * Math.PI) * Radius
                         End If
                     End If
                 End If
@@ -1726,7 +1726,8 @@ Module General
             ToAct.Resource(iResource).Name = FromAct.Resource(iResource).Name
             ToAct.Resource(iResource).numReqd = FromAct.Resource(iResource).numReqd
         Next iResource
-        ToAct.Resource = FromAct.Resource
+        ' The copy keeps its own resource array, filled above, and the count that goes with it.
+        ToAct.numResource = FromAct.numResource
         ReDim ToAct.InputValues(FromAct.numInputs - 1)
         For iStep = 0 To FromAct.numInputs - 1
             ToAct.InputValues(iStep) = FromAct.InputValues(iStep)

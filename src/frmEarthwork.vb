@@ -202,6 +202,10 @@ Public Class frmEarthwork
                 Label7.Visible = False
             End If
 
+            ' The segment's own models are chosen before its quantities recompute production.
+            If Model.MassSection(cmbEWSection.SelectedIndex).DozerName <> "" Then cmbDozerType.SelectedItem = Model.MassSection(cmbEWSection.SelectedIndex).DozerName
+            If Model.MassSection(cmbEWSection.SelectedIndex).ScraperName <> "" Then cmbScraperType.SelectedItem = Model.MassSection(cmbEWSection.SelectedIndex).ScraperName
+            If Model.MassSection(cmbEWSection.SelectedIndex).TruckName <> "" Then cmbTruckType.SelectedItem = Model.MassSection(cmbEWSection.SelectedIndex).TruckName
             ' update the data in the fields
             txtShortQuantity.Text = RString(Model.MassSection(cmbEWSection.SelectedIndex).ShortQuantity, 1)
             txtShortAHD.Text = RString(Model.MassSection(cmbEWSection.SelectedIndex).ShortAHD, 1)
@@ -263,7 +267,8 @@ Public Class frmEarthwork
         If cmbEWSection.SelectedIndex >= 0 Then
             ' recalculate the productivity and time
             If Model.MassSection(cmbEWSection.SelectedIndex).MediumQuantity > 0 Then
-                Model.MassSection(cmbEWSection.SelectedIndex).numScraper = txtNumScraper.Text
+                Dim enteredScrapers As Integer
+                If Integer.TryParse(txtNumScraper.Text, enteredScrapers) Then Model.MassSection(cmbEWSection.SelectedIndex).numScraper = enteredScrapers
                 ' Same lower bound of 1 as for the scraper type change. Rewriting the box
                 ' re-enters this handler once.
                 If Model.MassSection(cmbEWSection.SelectedIndex).numScraper <= 0 Then
@@ -301,7 +306,8 @@ Public Class frmEarthwork
         If cmbEWSection.SelectedIndex >= 0 Then
             ' recalculate the productivity and time
             If Model.MassSection(cmbEWSection.SelectedIndex).LongQuantity > 0 Then
-                Model.MassSection(cmbEWSection.SelectedIndex).numTruck = txtNumTruck.Text
+                Dim enteredTrucks As Integer
+                If Integer.TryParse(txtNumTruck.Text, enteredTrucks) Then Model.MassSection(cmbEWSection.SelectedIndex).numTruck = enteredTrucks
                 ' Same lower bound of 1 as for the truck type change. Rewriting the box re-enters
                 ' this handler once.
                 If Model.MassSection(cmbEWSection.SelectedIndex).numTruck <= 0 Then

@@ -82,10 +82,11 @@ Partial Public Class frmEditCalendar
         calStageNo = ExpertSystem.StageNo
 
         ' In auto-update or cash-flow runs, the form saves and closes itself without user input.
+        ' The handlers are called directly, since PerformClick does nothing before the form shows.
         ExpertSystem.CalendarOpen = True
         If ExpertSystem.AutoUpdate Or ExpertSystem.CashFlow Then
-            Me.cmdSave.PerformClick()
-            Me.cmdClose.PerformClick()
+            cmdSave_Click(cmdSave, EventArgs.Empty)
+            cmdClose_Click(cmdClose, EventArgs.Empty)
         End If
     End Sub
 

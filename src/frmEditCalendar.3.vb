@@ -279,14 +279,15 @@ Partial Public Class frmEditCalendar
         End If
         'Good Friday
         EasterDate(YearNo, EasterMonth, EasterDay)
-        ' Marks the day before the returned Easter date. When that date is the 1st, the day before
-        ' is taken as 31 March.
-        If EasterDay > 1 Then
-            If MonthNo = EasterMonth And DayNo = EasterDay - 1 Then
+        ' Marks the Friday two days before the returned Easter Sunday. When that is the 1st or
+        ' 2nd of April, Good Friday is 30 or 31 March. A year outside the table returns month and
+        ' day 0, and has none.
+        If EasterDay > 2 Then
+            If MonthNo = EasterMonth And DayNo = EasterDay - 2 Then
                 holiday = True
             End If
-        Else
-            If MonthNo = 3 And DayNo = 31 Then
+        ElseIf EasterMonth > 0 Then
+            If MonthNo = 3 And DayNo = 29 + EasterDay Then
                 holiday = True
             End If
         End If

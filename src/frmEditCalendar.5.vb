@@ -51,10 +51,10 @@ Partial Public Class frmEditCalendar
             If Not Mid(ExpertSystem.PlotConstraints(ExpertSystem.numPlotConstraints).Type, Len(ExpertSystem.PlotConstraints(ExpertSystem.numPlotConstraints).Type) - 1, 2) = "TC" Then
             End If
         End If
-        ' For year-less dates, FirstDay gets the start year + 1 and LastDay gets the start year.
-        ' With a 2010 start, "12/1" and "4/30" become 12/1/2011 and 4/30/2010.
+        ' For year-less dates, FirstDay and LastDay get the start year, as Modify and Save give them.
+        ' With a 2010 start, "12/1" and "4/30" become 12/1/2010 and 4/30/2010.
         If CheckAllYears(txtFirstDay.Text) Then
-            ExpertSystem.PlotConstraints(ExpertSystem.numPlotConstraints).FirstDay = Trim(txtFirstDay.Text) & "/" & Trim(Year(ExpertSystem.SProj.StartDate) + 1)
+            ExpertSystem.PlotConstraints(ExpertSystem.numPlotConstraints).FirstDay = Trim(txtFirstDay.Text) & "/" & Trim(Year(ExpertSystem.SProj.StartDate))
             ExpertSystem.PlotConstraints(ExpertSystem.numPlotConstraints).LastDay = Trim(txtLastDay.Text) & "/" & Trim(Year(ExpertSystem.SProj.StartDate))
         Else
             ExpertSystem.PlotConstraints(ExpertSystem.numPlotConstraints).FirstDay = txtFirstDay.Text
@@ -95,10 +95,10 @@ Partial Public Class frmEditCalendar
                         If NumDaysInMonth = 28 And (Math.Floor((Year(ExpertSystem.Plan.StartDate) + i) / 4) * 4 = Year(ExpertSystem.Plan.StartDate) + i) Then NumDaysInMonth = 29
                         'number of days with possible rain
                         TotWorkDays = NumDaysInMonth - WorkingDaysPerMonth(j) - 8
-                        ' CDate parses with the current culture, so this month/day/year text is
-                        ' read as intended only where that order applies.
+                        ' The date is built from its parts, so it does not depend on the culture's
+                        ' date order.
                         Date2 = Trim(j) & "/" & Trim(1) & "/" & Trim(Year(ExpertSystem.Plan.StartDate) + i)
-                        CheckDate = CDate(Date2)
+                        CheckDate = DateSerial(Year(ExpertSystem.Plan.StartDate) + i, j, 1)
                         ' With Sunday as day 1, 5 to 7 and 1 are Thursday to Sunday. The start
                         ' weekday fixes how many weekend days lie beyond four full weeks. For
                         ' example, a 31-day month starting Friday has five Saturdays and five
@@ -135,7 +135,7 @@ Partial Public Class frmEditCalendar
                                 DayFraction = NumDaysCount / NumDaysInMonth
                                 For day = 1 To NumDaysInMonth
                                     Date1 = Trim(j) & "/" & Trim(day) & "/" & Trim(Year(ExpertSystem.Plan.StartDate) + i)
-                                    CheckDate = CDate(Date1)
+                                    CheckDate = DateSerial(Year(ExpertSystem.Plan.StartDate) + i, j, day)
                                     MonthFraction = (day + RainDayShift(i * 12 + j)) * DayFraction
                                     ' A day is picked when the fractional part of (day + shift) *
                                     ' DayFraction falls in (0.5, 0.5 + DayFraction]. Each day adds

@@ -25,7 +25,8 @@ Partial Public Class frmEditCalendar
         ' When SP is ExpertSystem.SProj, as cmdSave passes it, this reads the stored flag before
         ' the next line overwrites it from the checkbox. The seeding therefore follows the
         ' previously saved setting.
-        If My.Forms.ExpertSystem.SProj.ProjCalendar.RandTempConstr = True Then Call Randomize(1)
+        ' Rnd(-1) just before Randomize(1) restarts the same sequence on every save.
+        If My.Forms.ExpertSystem.SProj.ProjCalendar.RandTempConstr = True Then Call Rnd(-1) : Call Randomize(1)
     'can create same calendar multiple times - with random number generator with same initial seed
         SP.ProjCalendar.RandTempConstr = chkRandTempConstr.Checked
         SP.ProjCalendar.Standard = rdbCalendarDay.Text
@@ -350,7 +351,7 @@ Partial Public Class frmEditCalendar
             PL.Activity(MasterNo).Master.Plan.Activity(SubMasterNo).Master.CalendarDefined = True
             My.Forms.ExpertSystem.PlotCalendarDefined = True
             PL.Activity(MasterNo).Master.Plan.Activity(SubMasterNo).Master.numConstraints = nPC
-            PL.Activity(MasterNo).Master.Plan.Activity(SubMasterNo).Master.ActivitySpecificConstraints = PL.MasterActivitySpecificConstraints
+            PL.Activity(MasterNo).Master.Plan.Activity(SubMasterNo).Master.ActivitySpecificConstraints = PP.MasterActivitySpecificConstraints
             CopyConstraints(PC, PL.Activity(MasterNo).Master.Plan.Activity(SubMasterNo).Master.Constraints, PL.Activity(MasterNo).Master.Plan.Activity(SubMasterNo).Master.numConstraints)
             CopyPlan(PP, PL.Activity(MasterNo).Master.Plan.Activity(SubMasterNo).Master.Plan, False, 37)
         End If

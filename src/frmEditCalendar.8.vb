@@ -114,9 +114,9 @@ Partial Public Class frmEditCalendar
         Dim Name As String
         Dim RepeatNo As String
         Dim PlotPlanBarNum As Integer
-        ' Each activity can give two rows, a low and a high limit, hence twice numActivity
-        ' entries. The array is indexed by row number, not by activity.
-        ReDim TemperatureToActivityMap((2 * ExpertSystem.PlotPlan.numActivity) - 1)
+        ' Each activity can give two rows, a low and a high limit, numbered from 1, hence indices
+        ' up to twice numActivity. The array is indexed by row number, not by activity.
+        ReDim TemperatureToActivityMap(2 * ExpertSystem.PlotPlan.numActivity)
         ActivityLeft = picMap.Left + picMap.Width + 10
         TemperatureLeft = ActivityLeft + 190
         FirstDayLeft = TemperatureLeft + 40
@@ -402,8 +402,8 @@ Partial Public Class frmEditCalendar
                         cmdAddHT.Top = _
                             picMap.Top + (ActiveRows - ScrollBarPos) * (rowHeight + 5)
                         cmdAddHT.Text = "Add"
-                        If ExpertSystem.PlotPlan.Temperatures(PlotPlanBarNum).FirstDay < _
-                            CDate("1/1/2000") Or ExpertSystem.PlotPlan.Temperatures(PlotPlanBarNum).LastDay < CDate("1/1/2000") Then
+                        If ExpertSystem.PlotPlan.Temperatures(PlotPlanBarNum).FirstDayHT < _
+                            CDate("1/1/2000") Or ExpertSystem.PlotPlan.Temperatures(PlotPlanBarNum).LastDayHT < CDate("1/1/2000") Then
                             cmdAddHT.Enabled = False
                         End If
                         AddHandler cmdAddHT.Click, AddressOf AddTemperatureConstraint

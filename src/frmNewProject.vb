@@ -159,7 +159,8 @@ Public Class frmNewProject
 
                             Next
                             If HaveItem = False Then
-                                ReDim Preserve ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes)
+                                ' The numNewCIs slots reserved after the entries move up with them.
+                                ReDim Preserve ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes + ExpertSystem.numNewCIs)
                                 ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes).Name = ExpertSystem.Plan.Activity(b).Name
                                 ExpertSystem.EVTAZOActivities(ExpertSystem.numEVTAZOTypes).Unit = ExpertSystem.Plan.Activity(b).Units
                                 ExpertSystem.numEVTAZOTypes += 1
@@ -370,6 +371,8 @@ Public Class frmNewProject
     Private Sub txtComplCalendar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtComplCalendar.Click
         MonthCalendar1.Top = txtComplDate.Top + txtComplDate.Height
         MonthCalendar1.Left = txtComplDate.Left
+        ' Selecting a date restores this height, as it does for the start calendar.
+        oldHeight = Me.Height
         StartDate = False
         MonthCalendar1.MaxSelectionCount = 1
         MonthCalendar1.Visible = True
@@ -427,6 +430,8 @@ Public Class frmNewProject
                         ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).Cost(b) = CDbl(sr.ReadLine())
                         ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).Price(b) = CDbl(sr.ReadLine())
                         ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).numResource = CInt(sr.ReadLine())
+                        ' The resource count is known only now, so the second dimension grows to it.
+                        ReDim Preserve ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).AResource(ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).numActivity - 1, ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).numResource - 1)
                         For c = 0 To ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).numResource - 1
                             ExpertSystem.TemplateLibrary(ExpertSystem.numTemplates).AResource(b, c).NumReqd = CInt(sr.ReadLine())
                         Next
@@ -489,9 +494,14 @@ Public Class frmNewProject
 
             frmtemplateDialog.Show()
         Else
-            ' CInt throws on non-numeric input or a cancelled prompt, and 0 gives an empty Stages
-            ' array.
-            ExpertSystem.numStages = CInt(InputBox("How many stages to define?", "Number of Stages", "1"))
+            ' A cancelled prompt or text that is not a number defines no stages, and Define Stages
+            ' stays for another try. 0 gives an empty Stages array.
+            Dim stagesAnswer As String = InputBox("How many stages to define?", "Number of Stages", "1")
+            If Not IsNumeric(stagesAnswer) Then
+                cmdReview.Visible = True
+                Exit Sub
+            End If
+            ExpertSystem.numStages = CInt(stagesAnswer)
             ReDim ExpertSystem.Stages(ExpertSystem.numStages - 1)
             For b = 0 To ExpertSystem.numStages - 1
                 ExpertSystem.Stages(b).stageName = "Stage " & Trim(b + 1)

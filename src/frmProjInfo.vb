@@ -83,9 +83,9 @@ Public Class frmProjInfo
             txtCounty.Visible = True
         End If
         ' An "Open Project" dialog commits the loaded values at once, without waiting for the
-        ' user.
+        ' user. The handler is called directly, since PerformClick does nothing before the form shows.
         If Me.Text = "Open Project" Then
-            cmdOK.PerformClick()
+            cmdOK_Click(cmdOK, EventArgs.Empty)
         End If
     End Sub
 

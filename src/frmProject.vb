@@ -51,7 +51,7 @@ Public Class frmProject
         ExpertSystem.SaveFile.Filter = "Expert System Project|*.esp"
         ExpertSystem.SaveFile.Title = "Save Project Data File"
         ExpertSystem.SaveFile.FileName = ExpertSystem.ProjectName & ".esp"
-        ExpertSystem.SaveFile.ShowDialog()
+        If ExpertSystem.SaveFile.ShowDialog() <> Windows.Forms.DialogResult.OK Then Exit Sub
         If ExpertSystem.SaveFile.FileName = "" Then Exit Sub
         FStream = New System.IO.FileStream(ExpertSystem.SaveFile.FileName, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.None)
         FReader = New System.IO.StreamWriter(FStream)
@@ -71,11 +71,17 @@ Public Class frmProject
         ' into SProj.StageStartDate at the same index.
         txtStageStartDate.Text = CStr(ExpertSystem.Plan.StageStartDate(cmbStageNo.SelectedIndex))
         txtStageFinishDate.Text = CStr(ExpertSystem.Plan.StageFinishDate(cmbStageNo.SelectedIndex))
+        ' The sub-stage list shows the selected stage's own sub-stages.
+        cmbSubStageNo.Items.Clear()
+        For i As Integer = 1 To numSubStages(cmbStageNo.SelectedIndex)
+            cmbSubStageNo.Items.Add(i)
+        Next
     End Sub
 
     Private Sub cmbTemplate_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbTemplate.SelectedIndexChanged
-        ' templateNo covers stages 0 to 10 and sub-stages 0 to 100.
-        templateNo(cmbStageNo.SelectedIndex, cmbSubStageNo.SelectedIndex) = cmbTemplate.SelectedIndex
+        ' templateNo covers stages 0 to 10 and sub-stages 0 to 100; with no stage or sub-stage
+        ' selected, the network is only drawn.
+        If cmbStageNo.SelectedIndex >= 0 And cmbSubStageNo.SelectedIndex >= 0 Then templateNo(cmbStageNo.SelectedIndex, cmbSubStageNo.SelectedIndex) = cmbTemplate.SelectedIndex
         CreateCPM(cmbTemplate.SelectedIndex, True)
     End Sub
 
@@ -90,7 +96,7 @@ Public Class frmProject
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         ' Load templates
-        numTemplates = 1
+        numTemplates = 3
         ' Templates must be sized before ReadTemplate fills index 0, which matches the first combo
         ' item.
         ReDim Templates(numTemplates - 1)
@@ -101,6 +107,8 @@ Public Class frmProject
 
         cmbTemplate.Items.Add("Excavate")
         cmbTemplate.Items.Add("Pave")
+        ReadTemplate("Excavate", 1)
+        ReadTemplate("Pave", 2)
 
         ' Load Crews
         numCrews = 4
@@ -119,8 +127,8 @@ Public Class frmProject
 
     ''' <summary>
     ''' Recomputes the layout first, then draws a new group box of task nodes and connector lines.
-    ''' Each call adds another group named Group1, and RemoveGroupBox with a left edge of 20 or less
-    ''' removes it.
+    ''' Each call replaces the network drawn before with a group named Group1, and RemoveGroupBox
+    ''' with a left edge of 20 or less removes it.
     ''' </summary>
     Public Sub CreateCPM(ByVal TIndex As Integer, ByVal Initial As Boolean)
         Dim i, j, k As Integer
@@ -129,6 +137,11 @@ Public Class frmProject
         Dim VOffset As Integer = 10
 
         AnalyzeCPM(TIndex, Initial)
+
+        ' The network drawn before is replaced, not left behind the new one.
+        For Each oldNetwork In Controls.OfType(Of GroupBox)().Where(Function(g) g.Controls.OfType(Of TaskNode)().Any()).ToList()
+            oldNetwork.Dispose()
+        Next
 
         Dim NewGroup As New GroupBox
         NewGroup.Parent = Me
@@ -897,7 +910,8 @@ Public Class frmProject
                 End If
                 If TypeOf child Is Button Then
                     HPos = ctrlParent.Left
-                    If HPos = 20 Then ExpertSystem.SProj.MajorWorktypes(CInt(child.Text)).Checked = child.Enabled
+                    ' The CPM network's connector buttons, also at left 20, have no text and hold no state.
+                    If HPos = 20 And child.Text <> "" Then ExpertSystem.SProj.MajorWorktypes(CInt(child.Text)).Checked = child.Enabled
                     If HPos = 220 Then ExpertSystem.SProj.SubWorktypes(CInt(child.Text)).Checked = child.Enabled
                     If HPos = 420 Then ExpertSystem.SProj.MinorWorktypes(CInt(child.Text)).Checked = child.Enabled
                     If HPos = 620 Then ExpertSystem.SProj.Functions(CInt(child.Text)).Checked = child.Enabled

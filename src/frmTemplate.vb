@@ -452,8 +452,8 @@ Public Class frmTemplate
         Me.Height = numActivities * RowHeight + ExtraHeight
 
         ' Here renumbering goes upward for the same reason, so each reference drops by one exactly
-        ' once: 6 becomes 5 before 7 becomes 6.
-        For i = ActNo To numActivities - 1
+        ' once: 6 becomes 5 before 7 becomes 6, up to the former last number.
+        For i = ActNo To numActivities
             UpdatePredStrings(i, i + 1)
         Next i
         lastChangeAdd = False
@@ -637,7 +637,8 @@ Public Class frmTemplate
     ''' Renumbers every reference to activity oldNum as newNum in all predecessor strings. Each
     ''' comma-separated entry is a number followed by an optional suffix that starts at the first S
     ''' or F, in either case. For example, "3,12SS+2" with oldNum 12 and newNum 13 becomes
-    ''' "3,13SS+2". Only the number part is compared, so suffixes pass through unchanged.
+    ''' "3,13SS+2". Only the number part is compared, so suffixes pass through unchanged. An empty
+    ''' string or entry reads as 0, no predecessor.
     ''' </summary>
     Private Sub UpdatePredStrings(ByVal newNum As Integer, ByVal oldNum As Integer)
         'Look at old number
@@ -657,7 +658,7 @@ Public Class frmTemplate
                     Do
                         i = i + 1
                     Loop While Mid(itState, i, 1) <> "S" And Mid(itState, i, 1) <> "s" And Mid(itState, i, 1) <> "F" And Mid(itState, i, 1) <> "f" And i <= Len(itState)
-                    itNum = Mid(itState, 1, i - 1)
+                    itNum = Val(Mid(itState, 1, i - 1))
 
                     If itNum = oldNum Then itNum = newNum
                     changed = changed & itNum & Mid(itState, i, Len(itState) - i + 1) & ","
@@ -673,7 +674,7 @@ Public Class frmTemplate
             Do
                 i = i + 1
             Loop While Mid(itState, i, 1) <> "S" And Mid(itState, i, 1) <> "s" And Mid(itState, i, 1) <> "F" And Mid(itState, i, 1) <> "f" And i <= Len(itState)
-            itNum = Mid(itState, 1, i - 1)
+            itNum = Val(Mid(itState, 1, i - 1))
 
             If itNum = oldNum Then itNum = newNum
             changed = changed & itNum & Mid(itState, i, Len(itState) - i + 1)
@@ -726,9 +727,9 @@ Public Class frmTemplate
                 If Not (reject) Then ExpertSystem.SProj.TemplateActivities(1, i) = a
             Next i
             DisableTextBoxes(Me)
-            ' For a multi-stage project the template is copied into its stage, and frmNewProject's
-            ' OK is enabled once every stage has been reviewed.
-            If ExpertSystem.MultiStage = True Then
+            ' For a multi-stage project an accepted template is copied into its stage, and
+            ' frmNewProject's OK is enabled once every stage has been reviewed.
+            If ExpertSystem.MultiStage = True And b Then
                 ExpertSystem.SProj.TemplateName = ExpertSystem.TemplateLibrary(ExpertSystem.TemplateNo).Name
                 CopySProj(ExpertSystem.SProj, ExpertSystem.Stages(ExpertSystem.StageNo).SProj)
                 frmNewProject.numStagesReviewed = frmNewProject.numStagesReviewed + 1
