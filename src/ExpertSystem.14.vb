@@ -258,7 +258,7 @@ Partial Public Class ExpertSystem
                     .Weight = 2
                 End With
             End With
-            With .Range(RangeString(endRow + 6, 2, endRow + 5, 6))
+            With .Range(RangeString(endRow + 5, 6, endRow + 5, 6))
                 With .Borders(9)
                     .LineStyle = 1
                     .ColorIndex = 0

@@ -432,6 +432,7 @@ Partial Public Class ExpertSystem
 
         ' PanOn is also read by box zoom.
         PanOn = Not PanOn
+        If cmdPan.Image IsNot Nothing Then cmdPan.Image.Dispose()
         If PanOn Then
             cmdPan.Image = Image.FromFile("C:\ExpertSystem\Program\ExpertSystem\ExpertSystem\Resources\PanInverse.bmp")
         Else

@@ -284,9 +284,10 @@ Partial Public Class ExpertSystem
 
             'DRAWS PLAN
             'DRAWS CALENDAR
-            Dim DayDate(Plan.WindowDuration) As Integer
-            Dim DayMonth(Plan.WindowDuration) As String
-            Dim DayJulian(Plan.WindowDuration) As Date
+            ' The markers below take 2 entries, and 4 more for each stage.
+            Dim DayDate(Math.Max(Plan.WindowDuration, 1 + 4 * Plan.numStages)) As Integer
+            Dim DayMonth(Math.Max(Plan.WindowDuration, 1 + 4 * Plan.numStages)) As String
+            Dim DayJulian(Math.Max(Plan.WindowDuration, 1 + 4 * Plan.numStages)) As Date
             Dim DayCount As Integer = 0
             Dim rowCount As Integer
             Dim lineCount As Long
@@ -495,10 +496,11 @@ Partial Public Class ExpertSystem
                 x_pivot = Plan.leftCorner + Plan.WindowDuration * Plan.colDayWidth 'IDENTIFIES THE END OF THE PLOT REGION
                 If CashFlow = True And idx = p_numActivities Then
                     ' The totals row spans the visible window only, with both ends clamped to day
-                    ' 0 or later.
+                    ' 0 or later, and the finish to the last day DailyResource holds.
                     p_Start = HScrollBar1.Value : p_Finish = p_Start + Plan.WindowDuration - 1
                     If p_Start < 0 Then p_Start = 0
                     If p_Finish < 0 Then p_Finish = 0
+                    If p_Finish > UBound(PlotPlan.DailyResource, 1) Then p_Finish = UBound(PlotPlan.DailyResource, 1)
                 Else
                     ' The bar covers ES to EF - 1 - FloatUsed inclusive. Example: ES 5, EF 10 and
                     ' FloatUsed 2 give days 5, 6 and 7. If FloatUsed reaches the duration, the
@@ -754,6 +756,7 @@ Partial Public Class ExpertSystem
 
                 Next
             End If
+            f1.Dispose() : brush.Dispose() : format.Dispose()
 
         End If
 
@@ -964,6 +967,7 @@ Partial Public Class ExpertSystem
 
                 x1 = x1 + p_colWidth
             Next
+            f1.Dispose() : brush.Dispose() : format.Dispose()
         End If
 
     End Sub

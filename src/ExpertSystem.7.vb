@@ -106,9 +106,9 @@ Partial Public Class ExpertSystem
                 End If
             Next
             ' A new project takes its default duration from a numeric CrewType greater than 0, but
-            ' only when no duration is set yet.
+            ' only when no duration is set yet and a critical item of the activity's name was found.
             If NewProject Then
-                If Val(CriticalItems(LocalPlan.Activity(i).CINo).CrewType) > 0 And LocalPlan.Activity(i).Duration = 0 Then LocalPlan.Activity(i).Duration = Val(CriticalItems(LocalPlan.Activity(i).CINo).CrewType)
+                If CriticalItems(LocalPlan.Activity(i).CINo).Name = LocalPlan.Activity(i).Name And Val(CriticalItems(LocalPlan.Activity(i).CINo).CrewType) > 0 And LocalPlan.Activity(i).Duration = 0 Then LocalPlan.Activity(i).Duration = Val(CriticalItems(LocalPlan.Activity(i).CINo).CrewType)
             End If
         Next
     End Sub
@@ -141,7 +141,7 @@ Partial Public Class ExpertSystem
             NoLabels = 0
             For Each ctrl As Control In ctrlParent.Controls
                 If TypeOf ctrl Is Label Then
-                    ctrlParent.Controls.Remove(ctrl)
+                    ctrl.Dispose()
                     NoLabels = NoLabels + 1
                 End If
             Next
@@ -158,7 +158,7 @@ Partial Public Class ExpertSystem
             NoButtons = 0
             For Each ctrl As Control In ctrlParent.Controls
                 If TypeOf ctrl Is Button Then
-                    ctrlParent.Controls.Remove(ctrl)
+                    ctrl.Dispose()
                     NoButtons = NoButtons + 1
                 End If
             Next
@@ -506,6 +506,7 @@ Partial Public Class ExpertSystem
     Private Sub OpenPictureFile()
         ' Does nothing when no sheet is selected.
         If Not cmbPictFileName.SelectedIndex = -1 Then
+            If Pict1 IsNot Nothing Then Pict1.Dispose()
             Pict1 = New Bitmap(plotMaps(cmbPictFileName.SelectedIndex).FileName)
             PlotMinPoint.X = 0
             ' The plot extents are the bitmap's pixel size, which FitView needs.

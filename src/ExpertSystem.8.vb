@@ -206,6 +206,7 @@ Partial Public Class ExpertSystem
         numMaps = 11
         ReDim plotMaps(0 To numMaps - 1)
 
+        cmbPictFileName.Items.Clear()
         For MapNo = 72 To 82
             cmbPictFileName.Items.Add(MapNo)
         Next

@@ -248,6 +248,11 @@ Public Class frmCalculator
         UpdateValues()
     End Sub
 
+    Private Sub txtQuantity_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtQuantity.TextChanged
+        Quantity = Val(txtQuantity.Text)
+        UpdateValues()
+    End Sub
+
     Private Sub txtDistance_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtDistance.TextChanged
         Distance = Val(txtDistance.Text)
         UpdateValues()

@@ -31,6 +31,9 @@ Partial Public Class frmEditCalendar
             y += 1
         End While
         Me.cmdAddConstraint.Text = "Add"
+        ' A later call, as from the working-day option, lists each entry once again.
+        cmbConstraintType.Items.Clear()
+        cmbActivity.Items.Clear()
         cmbConstraintType.Items.Add("Holidays")
         cmbConstraintType.Items.Add("Weekends-1 day")
         cmbConstraintType.Items.Add("Weekends-2 day")

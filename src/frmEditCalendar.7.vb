@@ -37,6 +37,7 @@ Partial Public Class frmEditCalendar
                 picMap.Visible = True
                 ' The relative path is resolved against the current working directory. Pict1 must
                 ' be loaded before picMap paints or is clicked.
+                If Pict1 IsNot Nothing Then Pict1.Dispose()
                 Pict1 = New Bitmap("illinois county map.bmp")
                 MapOpen = True
                 If ExpertSystem.SProj.ProjectLocated Then

@@ -579,7 +579,9 @@ Public Class frmTemplate
             ' one, so passes repeat until one removes nothing.
             For Each a In ctrlParent.Controls
                 If TypeOf (a) Is Button And a.Top < Me.Height - 90 And a.Left > minLeft Then
-                    ctrlParent.Controls.Remove(a)
+                    ' Disposing also removes it; its font, made for it alone, goes too.
+                    a.Dispose()
+                    a.Font.Dispose()
                     count += 1
                 End If
             Next a
@@ -591,7 +593,9 @@ Public Class frmTemplate
             count = 0
             For Each a In ctrlParent.Controls
                 If TypeOf (a) Is Label And a.Top > RowHeight And a.Top < Me.Height - 90 Then
-                    ctrlParent.Controls.Remove(a)
+                    ' Disposing also removes it; its font, made for it alone, goes too.
+                    a.Dispose()
+                    a.Font.Dispose()
                     count += 1
                 End If
             Next a
@@ -603,7 +607,9 @@ Public Class frmTemplate
             count = 0
             For Each a In ctrlParent.Controls
                 If TypeOf (a) Is TextBox Then
-                    ctrlParent.Controls.Remove(a)
+                    ' Disposing also removes it; its font, made for it alone, goes too.
+                    a.Dispose()
+                    a.Font.Dispose()
                     count += 1
                 End If
             Next a
@@ -615,7 +621,9 @@ Public Class frmTemplate
             count = 0
             For Each a In ctrlParent.Controls
                 If TypeOf (a) Is ComboBox Then
-                    ctrlParent.Controls.Remove(a)
+                    ' Disposing also removes it; its font, made for it alone, goes too.
+                    a.Dispose()
+                    a.Font.Dispose()
                     count += 1
                 End If
             Next a
@@ -661,7 +669,7 @@ Public Class frmTemplate
                     itNum = Val(Mid(itState, 1, i - 1))
 
                     If itNum = oldNum Then itNum = newNum
-                    changed = changed & itNum & Mid(itState, i, Len(itState) - i + 1) & ","
+                    changed = changed & itNum & Mid(itState, i) & ","
 
                     i = j
 
@@ -677,7 +685,7 @@ Public Class frmTemplate
             itNum = Val(Mid(itState, 1, i - 1))
 
             If itNum = oldNum Then itNum = newNum
-            changed = changed & itNum & Mid(itState, i, Len(itState) - i + 1)
+            changed = changed & itNum & Mid(itState, i)
             TAs(1, k) = changed
 
         Next k

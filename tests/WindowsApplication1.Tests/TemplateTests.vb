@@ -48,11 +48,13 @@ Public Class TemplateTests
                    Assert.Equal("Tree Removal", TA(t, 0, 0))
                    Assert.Equal("Mobilization", TA(t, 0, 1))
                    Assert.Equal("1", TA(t, 1, 1))
-                   ' Delete the new row again; the numbers close up.
+                   ' Delete the new row again; the numbers close up, the last one too.
                    AddDelete(t, 0, 1)
                    Assert.Equal("Mobilization", TA(t, 0, 0))
                    Assert.Equal("1", TA(t, 1, 1))
-                   ' Add Below the last row.
+                   Assert.Equal("4", TA(t, 1, 4))
+                   ' An emptied predecessor box does not stop an add; Add Below the last row.
+                   Predecessors(t, 0).Text = ""
                    AddDelete(t, 4, 2)
                    Choose(t, "Seeding")
                    Assert.Equal("Seeding", TA(t, 0, 5))
