@@ -64,6 +64,13 @@ Public Class CalendarTests
                    cal.txtLastDay.Text = "12/31"
                    cal.cmdAddConstraint.PerformClick()
                    Assert.Equal(6, Rows(cal).Length)
+                   ' Its year-less dates take one year, so the range does not end before it starts.
+                   Assert.True(CDate(es.PlotConstraints(5).FirstDay) < CDate(es.PlotConstraints(5).LastDay))
+                   ' Good Friday, two days before Easter Sunday (28 March 2027), is a holiday; a
+                   ' year the Easter table does not hold has none.
+                   Assert.True(cal.CheckHoliday(2027, 3, 26, 6))
+                   Assert.False(cal.CheckHoliday(2027, 3, 27, 7))
+                   Assert.False(cal.CheckHoliday(2050, 3, 31, 5))
                    SelectRow(cal, 5)
                    cal.cmdAddConstraint.PerformClick()
                    Assert.Equal(5, Rows(cal).Length)

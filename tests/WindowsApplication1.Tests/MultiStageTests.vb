@@ -15,13 +15,30 @@ Public Class MultiStageTests
     <Fact>
     Public Sub StagesAreScheduledInOrderAndTheMenuSwitchesBetweenThem()
         NewProjectTests.StartNewProject(0)
+        ' A cancelled stage count defines no stage, and Define Stages stays.
+        UI.Click("Cancel")
         UI.Enter("2")
+        ' An illegal predecessor keeps the stage's review open until it is corrected.
+        UI.Click("OK")
         UI.Run(Sub()
                    Dim np = UI.Forms.frmNewProject
                    np.cmbProjectType.SelectedItem = "Multi-Stage"
                    Assert.Equal("Define Stages", np.cmdReview.Text)
                    np.cmdReview.PerformClick()
-                   ReviewStage(np, 0, "Resurfacing")
+                   Assert.True(np.cmdReview.Visible)
+                   np.cmdReview.PerformClick()
+                   Dim first = np.Controls.OfType(Of ComboBox)().Single(Function(c) c.Top = np.cmdReview.Top And c.Width = 350)
+                   first.SelectedItem = "Resurfacing"
+                   Raise.MouseDown(np.Controls.OfType(Of Button)().Single(Function(b) b.Top = np.cmdReview.Top And b.Text = "Review"))
+                   Dim t = NewProjectTests.Open(Of frmTemplate)()
+                   Dim pred = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Width = 140).OrderBy(Function(b) b.Top).ElementAt(1)
+                   pred.Text = "1x"
+                   t.cmdAccept.PerformClick()
+                   Assert.True(t.Visible)
+                   Assert.Equal(0, np.numStagesReviewed)
+                   pred.Text = "1"
+                   t.cmdAccept.PerformClick()
+                   Assert.Equal(1, np.numStagesReviewed)
                    Assert.False(np.cmdOK.Enabled)
                    ReviewStage(np, 1, "Reconstruction")
                    Assert.True(np.cmdOK.Enabled)

@@ -29,6 +29,12 @@ Public Class ScheduleViewTests
                    Assert.Equal("Tree Removal", Column(1)(0).Text)
                    Raise.Invoke(es, "OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 5, 5, 120))
                    Assert.Equal(0, es.VScrollBar1.Value)
+                   ' Working days to a date, as the Working Day calendar heads its columns: the
+                   ' start month from the 20th, whole months between, the end month from the 1st.
+                   Dim w = IO.File.ReadAllLines("MonthlyDays.dat").Select(Function(l) CInt(l.Split(","c)(0))).ToArray()
+                   Dim april = Math.Round(11 * w(3) / 30)
+                   Assert.Equal(CInt(april + Math.Round(5 * w(4) / 31)), es.CalendarToWorkingDay(#5/5/2027#, #4/20/2027#))
+                   Assert.Equal(CInt(april + w.Skip(4).Sum() + w(0) + w(1) + Math.Round(10 * w(2) / 31)), es.CalendarToWorkingDay(#3/10/2028#, #4/20/2027#))
                End Sub)
     End Sub
 

@@ -124,6 +124,10 @@ Public Class TemplateTests
                    t.cmdAccept.PerformClick()
                    Assert.Equal(es.Plan.Activity(2).EF, es.Plan.Activity(4).ES)
                    Assert.True(es.Plan.Activity(4).ES < before)
+                   ' A start-to-start link with no lag starts with its predecessor.
+                   pred.Text = "4SS0"
+                   t.cmdAccept.PerformClick()
+                   Assert.Equal(es.Plan.Activity(3).ES, es.Plan.Activity(4).ES)
                End Sub)
     End Sub
 
