@@ -116,6 +116,9 @@ Public Class CalendarTests
                    add.PerformClick()
                    Assert.Equal(count + 1, cal.lstConstraints.Items.Count)
                    Assert.Equal("HMA Binder Course", es.PlotConstraints(count).Activity)
+                   ' Back on the calendar, the temperature rows are released.
+                   cal.cmdToggleMap.PerformClick()
+                   Assert.True(add.IsDisposed)
                    cal.cmdSave.PerformClick()
                    cal.cmdClose.PerformClick()
                End Sub)
@@ -129,6 +132,25 @@ Public Class CalendarTests
                    Next
                    Assert.Equal(30, blocked)
                    Assert.True(open > 10)
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AnActivityWithBothTemperatureLimitsShowsARowForEach()
+        Dim est = IO.Path.Combine(IO.Path.GetTempPath(), "pcc.est")
+        IO.File.WriteAllLines(est, {"C-8", "1", "Portland Cement Concrete Pavement", "0"})
+        NewProjectTests.StartNewProject(0)
+        UI.Enter(est, "Open")
+        NewProjectTests.ReviewAndAccept("Saved Template")
+        NewProjectTests.Schedule()
+        Dim es = UI.Run(Function() UI.Forms.ExpertSystem)
+        UI.Run(Sub() es.CalendarToolStripMenuItem.PerformClick())
+        UI.Pump()
+        UI.Run(Sub()
+                   Dim cal = UI.Forms.frmEditCalendar
+                   cal.cmdToggleMap.PerformClick()
+                   Dim limits = cal.Controls.OfType(Of TextBox)().Where(Function(b) b.Width = 30 And b.Left > cal.picMap.Left).OrderBy(Function(b) b.Top).Select(Function(b) b.Text).ToArray()
+                   Assert.Equal({"40", "90"}, limits)
                End Sub)
     End Sub
 End Class

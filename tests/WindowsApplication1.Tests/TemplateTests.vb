@@ -42,8 +42,11 @@ Public Class TemplateTests
         Dim est = IO.Path.Combine(IO.Path.GetTempPath(), "revised.est")
         IO.File.Delete(est)
         UI.Run(Sub()
-                   ' Add Above on the first row, then a critical item for it.
+                   ' Add Above on the first row, then a critical item for it. The rows drawn before
+                   ' are released.
+                   Dim firstRow = Row(t, 0)
                    AddDelete(t, 0, 0)
+                   Assert.True(firstRow.IsDisposed)
                    Choose(t, "Tree Removal")
                    Assert.Equal("Tree Removal", TA(t, 0, 0))
                    Assert.Equal("Mobilization", TA(t, 0, 1))
