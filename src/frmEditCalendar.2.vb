@@ -128,6 +128,8 @@ Partial Public Class frmEditCalendar
             Label6.Top = Label1.Top
             Label7.Top = Label1.Top
             lstConstraints.Width = 800 * ssFont11Height / sizeAdjust
+            ' The button goes beside the widened list first, as at the end below.
+            cmdToggleMap.Left = lstConstraints.Width + 21
             GroupBox1.Width = cmdToggleMap.Left + cmdToggleMap.Width + 40
             GroupBox1.Height = lstConstraints.Top + lstConstraints.Height + 10
             cmbConstraintType.Top = Label1.Top + Label1.Height + 2
@@ -137,6 +139,8 @@ Partial Public Class frmEditCalendar
             cmbActivity.Top = cmbConstraintType.Top
             chkAllYears.Top = cmbConstraintType.Top
             lstConstraints.Top = cmbConstraintType.Top + cmbConstraintType.Height + 2
+            ' Again, now that the list has moved.
+            GroupBox1.Height = lstConstraints.Top + lstConstraints.Height + 10
             cmdAddConstraint.Top = lstConstraints.Top
             cmdToggleMap.Top = lstConstraints.Top + lstConstraints.Height - cmdToggleMap.Height
             Label5.Left = 200 * ssFont11Height / sizeAdjust + 5

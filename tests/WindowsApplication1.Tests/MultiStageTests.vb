@@ -84,6 +84,18 @@ Public Class MultiStageTests
                    Assert.True(opened.MultiStage)
                    Assert.Equal(starts, opened.Stages.Take(2).Select(Function(s) s.SProj.StartDate & " " & s.SProj.FinishDate & " " & s.Plan.numActivity).ToArray())
                    Assert.Equal(2, opened.MultiStageToolStripMenuItem.DropDownItems.Count)
+                   opened.OpenFile = New OpenFileDialog()
+               End Sub)
+        ' A version 1.0 file, with no stages, opened next is read as a single-stage project: its
+        ' header, then stage 1's schedule.
+        Dim old = IO.Path.Combine(IO.Path.GetTempPath(), "version1.esp")
+        IO.File.WriteAllLines(old, viewed.Skip(3).Take(17).Concat(viewed.Skip(22).TakeWhile(Function(l) l <> "Stage 2")))
+        UI.Enter(old, "Open")
+        UI.Run(Sub() opened.OpenProjectToolStripMenuItem.PerformClick())
+        UI.Pump()
+        UI.Run(Sub()
+                   Assert.False(opened.MultiStage)
+                   Assert.Equal(5, opened.Plan.numActivity)
                End Sub)
     End Sub
 End Class

@@ -127,9 +127,13 @@ Public Class TemplateTests
                    t.cmdAccept.PerformClick()
                    Assert.Equal(es.Plan.Activity(2).EF, es.Plan.Activity(4).ES)
                    Assert.True(es.Plan.Activity(4).ES < before)
-                   ' A start-to-start link with no lag starts with its predecessor.
+                   ' A start-to-start link with no lag starts with its predecessor. The lag of 1
+                   ' puts that start on a working day.
+                   Predecessors(t, 3).Text = "3SS1"
+                   t.cmdAccept.PerformClick()
                    pred.Text = "4SS0"
                    t.cmdAccept.PerformClick()
+                   Assert.True(es.Plan.Activity(4).WorkableDay(es.Plan.Activity(3).ES))
                    Assert.Equal(es.Plan.Activity(3).ES, es.Plan.Activity(4).ES)
                End Sub)
     End Sub
