@@ -101,8 +101,15 @@ Partial Public Class ExpertSystem
                         End If
                     Else
                         Sta = Plan.crewActivity(SelectedActivity, SelectedCrewActivity).StationA
-                        ' A start station alone bounds no area, so no outline is stored.
-                        Plan.crewActivity(SelectedActivity, SelectedCrewActivity).numPolyPts = 0
+                        ' A start station alone gives the A-B outline with B at A: a line across
+                        ' the road at station A, from offset 50 to -50.
+                        For k As Integer = 0 To 3
+                            Station.Station = Plan.crewActivity(SelectedActivity, SelectedCrewActivity).StationA
+                            Station.Offset = If(k < 2, 50.0, -50.0)
+                            StationOffsetToPlan(index, Station, Point1)
+                            Plan.crewActivity(SelectedActivity, SelectedCrewActivity).polyPts(k).X = Point1.X
+                            Plan.crewActivity(SelectedActivity, SelectedCrewActivity).polyPts(k).Y = Point1.Y
+                        Next
                     End If
                 End If
             Next

@@ -970,6 +970,11 @@ Partial Public Class ExpertSystem
             f1.Dispose() : brush.Dispose() : format.Dispose()
         End If
 
+        ' The pen, font, format and brushes made at the top serve this paint alone.
+        redPen.Dispose() : labelFont.Dispose() : labelFormat.Dispose()
+        For idx = 0 To 16
+            patternBrush(idx).Dispose() : constraintBrush(idx).Dispose()
+        Next
     End Sub
 
 End Class

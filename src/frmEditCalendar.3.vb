@@ -16,6 +16,10 @@ Partial Public Class frmEditCalendar
         ' replay loop and the selection loop further down still need it.
         x = ExpertSystem.numPlotConstraints 'Store the current number of constraints in the variable x
         ExpertSystem.numPlotConstraints = 0 'Set the number of constraints to zero
+        ' A later call, as from the working-day option, lists each entry below once again, and
+        ' replays the stored constraints with empty lists as the first call does.
+        cmbConstraintType.Items.Clear()
+        cmbActivity.Items.Clear()
         ' The caption reads "Read" only while stored constraints are replayed, and is set back to
         ' "Add" once they are done.
         Me.cmdAddConstraint.Text = "Read"
@@ -31,9 +35,6 @@ Partial Public Class frmEditCalendar
             y += 1
         End While
         Me.cmdAddConstraint.Text = "Add"
-        ' A later call, as from the working-day option, lists each entry once again.
-        cmbConstraintType.Items.Clear()
-        cmbActivity.Items.Clear()
         cmbConstraintType.Items.Add("Holidays")
         cmbConstraintType.Items.Add("Weekends-1 day")
         cmbConstraintType.Items.Add("Weekends-2 day")
