@@ -18,7 +18,6 @@ Partial Public Class frmEditCalendar
         Dim MonthFraction As Double, DayFraction As Double
         Dim NumDaysInMonth As Integer, TotWorkDays As Integer, DayMonth As Integer
         Dim day As Integer, NumDaysCount As Integer, flag As Integer
-        Dim Date1 As String, Date2 As String
         Dim NumProb As Integer
 
 
@@ -97,7 +96,6 @@ Partial Public Class frmEditCalendar
                         TotWorkDays = NumDaysInMonth - WorkingDaysPerMonth(j) - 8
                         ' The date is built from its parts, so it does not depend on the culture's
                         ' date order.
-                        Date2 = Trim(j) & "/" & Trim(1) & "/" & Trim(Year(ExpertSystem.Plan.StartDate) + i)
                         CheckDate = DateSerial(Year(ExpertSystem.Plan.StartDate) + i, j, 1)
                         ' With Sunday as day 1, 5 to 7 and 1 are Thursday to Sunday. The start
                         ' weekday fixes how many weekend days lie beyond four full weeks. For
@@ -134,7 +132,6 @@ Partial Public Class frmEditCalendar
                                 DayMonth = 0
                                 DayFraction = NumDaysCount / NumDaysInMonth
                                 For day = 1 To NumDaysInMonth
-                                    Date1 = Trim(j) & "/" & Trim(day) & "/" & Trim(Year(ExpertSystem.Plan.StartDate) + i)
                                     CheckDate = DateSerial(Year(ExpertSystem.Plan.StartDate) + i, j, day)
                                     MonthFraction = (day + RainDayShift(i * 12 + j)) * DayFraction
                                     ' A day is picked when the fractional part of (day + shift) *

@@ -427,8 +427,9 @@ Partial Public Class frmEditCalendar
             ' so passes repeat until one pass removes nothing.
             For Each ctrl In ctrlParent.Controls
                 ' Any Label, TextBox, Button or ComboBox whose Top lies strictly inside the band
-                ' is disposed, which removes it, including designer controls. Fixed controls must stay outside the
-                ' band. Callers pass picMap.Top - 5 so the heading row at picMap.Top is inside it.
+                ' is disposed, which removes it, including designer controls. Fixed controls must
+                ' stay outside the band. Callers pass picMap.Top - 5 so the heading row at
+                ' picMap.Top is inside it.
                 If TypeOf ctrl Is Label Then
                     If ctrl.Top > topOfRange And _
                         ctrl.Top < botOfRange Then

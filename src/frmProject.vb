@@ -910,7 +910,8 @@ Public Class frmProject
                 End If
                 If TypeOf child Is Button Then
                     HPos = ctrlParent.Left
-                    ' The CPM network's connector buttons, also at left 20, have no text and hold no state.
+                    ' The CPM network's connector buttons, also at left 20, have no text and hold
+                    ' no state.
                     If HPos = 20 And child.Text <> "" Then ExpertSystem.SProj.MajorWorktypes(CInt(child.Text)).Checked = child.Enabled
                     If HPos = 220 Then ExpertSystem.SProj.SubWorktypes(CInt(child.Text)).Checked = child.Enabled
                     If HPos = 420 Then ExpertSystem.SProj.MinorWorktypes(CInt(child.Text)).Checked = child.Enabled

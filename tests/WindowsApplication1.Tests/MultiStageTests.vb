@@ -1,5 +1,5 @@
 Public Class MultiStageTests
-    Private Shared Sub ReviewStage(ByVal np As frmNewProject, ByVal stage As Integer, ByVal template As String)
+    Private Shared Sub ReviewStage(ByVal np As frmNewProject, ByVal stage As Integer, ByVal template As String, Optional ByVal illegal As String = Nothing)
         Dim top = np.cmdReview.Top + stage * 30
         Dim combo = np.Controls.OfType(Of ComboBox)().Single(Function(c) c.Top = top And c.Width = 350)
         combo.SelectedItem = template
@@ -9,6 +9,16 @@ Public Class MultiStageTests
         Assert.False(review.Enabled)
         Dim t = NewProjectTests.Open(Of frmTemplate)()
         Assert.StartsWith("Stage " & (stage + 1) & " Template Review - " & template, t.Text)
+        If illegal IsNot Nothing Then
+            ' An illegal predecessor keeps the stage's review open until it is corrected.
+            Dim pred = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Width = 140).OrderBy(Function(b) b.Top).ElementAt(1)
+            Dim given = pred.Text
+            pred.Text = illegal
+            t.cmdAccept.PerformClick()
+            Assert.True(t.Visible)
+            Assert.Equal(stage, np.numStagesReviewed)
+            pred.Text = given
+        End If
         t.cmdAccept.PerformClick()
     End Sub
 
@@ -18,7 +28,7 @@ Public Class MultiStageTests
         ' A cancelled stage count defines no stage, and Define Stages stays.
         UI.Click("Cancel")
         UI.Enter("2")
-        ' An illegal predecessor keeps the stage's review open until it is corrected.
+        ' Rejected, for stage 1's illegal predecessor.
         UI.Click("OK")
         UI.Run(Sub()
                    Dim np = UI.Forms.frmNewProject
@@ -27,17 +37,7 @@ Public Class MultiStageTests
                    np.cmdReview.PerformClick()
                    Assert.True(np.cmdReview.Visible)
                    np.cmdReview.PerformClick()
-                   Dim first = np.Controls.OfType(Of ComboBox)().Single(Function(c) c.Top = np.cmdReview.Top And c.Width = 350)
-                   first.SelectedItem = "Resurfacing"
-                   Raise.MouseDown(np.Controls.OfType(Of Button)().Single(Function(b) b.Top = np.cmdReview.Top And b.Text = "Review"))
-                   Dim t = NewProjectTests.Open(Of frmTemplate)()
-                   Dim pred = t.Controls.OfType(Of TextBox)().Where(Function(b) b.Width = 140).OrderBy(Function(b) b.Top).ElementAt(1)
-                   pred.Text = "1x"
-                   t.cmdAccept.PerformClick()
-                   Assert.True(t.Visible)
-                   Assert.Equal(0, np.numStagesReviewed)
-                   pred.Text = "1"
-                   t.cmdAccept.PerformClick()
+                   ReviewStage(np, 0, "Resurfacing", "1x")
                    Assert.Equal(1, np.numStagesReviewed)
                    Assert.False(np.cmdOK.Enabled)
                    ReviewStage(np, 1, "Reconstruction")
