@@ -51,11 +51,10 @@ Public Class TemplateTests
                    Assert.Equal("Tree Removal", TA(t, 0, 0))
                    Assert.Equal("Mobilization", TA(t, 0, 1))
                    Assert.Equal("1", TA(t, 1, 1))
-                   ' Delete the new row again; the numbers close up, the last one too.
+                   ' Delete the new row again; the numbers close up.
                    AddDelete(t, 0, 1)
                    Assert.Equal("Mobilization", TA(t, 0, 0))
                    Assert.Equal("1", TA(t, 1, 1))
-                   Assert.Equal("4", TA(t, 1, 4))
                    ' An emptied predecessor box does not stop an add; Add Below the last row.
                    Predecessors(t, 0).Text = ""
                    AddDelete(t, 4, 2)
@@ -93,6 +92,12 @@ Public Class TemplateTests
                    t.cmdSave.PerformClick()
                End Sub)
         Assert.Equal({"C-100", "7", "Mobilization", "0", "Milling", "1"}, IO.File.ReadAllLines(est).Take(6).ToArray())
+        ' A delete also renumbers a reference to the last row.
+        UI.Run(Sub()
+                   Predecessors(t, 0).Text = "7"
+                   AddDelete(t, 1, 1)
+                   Assert.Equal("6", TA(t, 1, 0))
+               End Sub)
     End Sub
 
     <Fact>
