@@ -285,9 +285,10 @@ Partial Public Class ExpertSystem
             'DRAWS PLAN
             'DRAWS CALENDAR
             ' The markers below take 2 entries, and 4 more for each stage.
-            Dim DayDate(Math.Max(Plan.WindowDuration, 1 + 4 * Plan.numStages)) As Integer
-            Dim DayMonth(Math.Max(Plan.WindowDuration, 1 + 4 * Plan.numStages)) As String
-            Dim DayJulian(Math.Max(Plan.WindowDuration, 1 + 4 * Plan.numStages)) As Date
+            Dim lastMarker As Integer = Math.Max(Plan.WindowDuration, 1 + 4 * Plan.numStages)
+            Dim DayDate(lastMarker) As Integer
+            Dim DayMonth(lastMarker) As String
+            Dim DayJulian(lastMarker) As Date
             Dim DayCount As Integer = 0
             Dim rowCount As Integer
             Dim lineCount As Long
