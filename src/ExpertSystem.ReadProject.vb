@@ -92,46 +92,46 @@ Partial Public Class ExpertSystem
         ' in activity order, whether or not the project calendar is defined. Non-master
         ' activities contribute no lines.
         For i = 0 To PL.numActivity - 1
-                If PL.Activity(i).MasterActivity Then
-                    PL.Activity(i).Master.CalendarDefined = rd.ReadLine
-                    If PL.Activity(i).Master.CalendarDefined Then
-                        PL.Activity(i).Master.numConstraints = rd.ReadLine
-                        ReDim PL.Activity(i).Master.Constraints(PL.Activity(i).Master.numConstraints - 1)
-                        For j = 0 To PL.Activity(i).Master.numConstraints - 1
-                            PL.Activity(i).Master.Constraints(j).Type = rd.ReadLine
-                            PL.Activity(i).Master.Constraints(j).Name = rd.ReadLine
-                            PL.Activity(i).Master.Constraints(j).FirstDay = rd.ReadLine
-                            PL.Activity(i).Master.Constraints(j).LastDay = rd.ReadLine
-                            PL.Activity(i).Master.Constraints(j).Activity = rd.ReadLine
-                            PL.Activity(i).Master.Constraints(j).ActivityNo = rd.ReadLine
-                            PL.Activity(i).Master.Constraints(j).AllYears = rd.ReadLine
-                            PL.Activity(i).Master.Constraints(j).tempNo = rd.ReadLine
-                        Next
-                        ReadConstraints(PL.Activity(i).Master.Plan, rd)
-                        For j = 0 To PL.Activity(i).Master.Plan.numActivity - 1
-                            If PL.Activity(i).Master.Plan.Activity(j).MasterActivity Then
-                                PL.Activity(i).Master.Plan.Activity(j).Master.CalendarDefined = rd.ReadLine
-                                If PL.Activity(i).Master.Plan.Activity(j).Master.CalendarDefined Then
-                                    PL.Activity(i).Master.Plan.Activity(j).Master.numConstraints = rd.ReadLine
-                                    ReDim PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(PL.Activity(i).Master.Plan.Activity(j).Master.numConstraints - 1)
-                                    For k = 0 To PL.Activity(i).Master.Plan.Activity(j).Master.numConstraints - 1
-                                        PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).Type = rd.ReadLine
-                                        PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).Name = rd.ReadLine
-                                        PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).FirstDay = rd.ReadLine
-                                        PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).LastDay = rd.ReadLine
-                                        PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).Activity = rd.ReadLine
-                                        PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).ActivityNo = rd.ReadLine
-                                        PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).AllYears = rd.ReadLine
-                                        PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).tempNo = rd.ReadLine
-                                    Next
-                                    ReadConstraints(PL.Activity(i).Master.Plan.Activity(j).Master.Plan, rd)
-                                End If
+            If PL.Activity(i).MasterActivity Then
+                PL.Activity(i).Master.CalendarDefined = rd.ReadLine
+                If PL.Activity(i).Master.CalendarDefined Then
+                    PL.Activity(i).Master.numConstraints = rd.ReadLine
+                    ReDim PL.Activity(i).Master.Constraints(PL.Activity(i).Master.numConstraints - 1)
+                    For j = 0 To PL.Activity(i).Master.numConstraints - 1
+                        PL.Activity(i).Master.Constraints(j).Type = rd.ReadLine
+                        PL.Activity(i).Master.Constraints(j).Name = rd.ReadLine
+                        PL.Activity(i).Master.Constraints(j).FirstDay = rd.ReadLine
+                        PL.Activity(i).Master.Constraints(j).LastDay = rd.ReadLine
+                        PL.Activity(i).Master.Constraints(j).Activity = rd.ReadLine
+                        PL.Activity(i).Master.Constraints(j).ActivityNo = rd.ReadLine
+                        PL.Activity(i).Master.Constraints(j).AllYears = rd.ReadLine
+                        PL.Activity(i).Master.Constraints(j).tempNo = rd.ReadLine
+                    Next
+                    ReadConstraints(PL.Activity(i).Master.Plan, rd)
+                    For j = 0 To PL.Activity(i).Master.Plan.numActivity - 1
+                        If PL.Activity(i).Master.Plan.Activity(j).MasterActivity Then
+                            PL.Activity(i).Master.Plan.Activity(j).Master.CalendarDefined = rd.ReadLine
+                            If PL.Activity(i).Master.Plan.Activity(j).Master.CalendarDefined Then
+                                PL.Activity(i).Master.Plan.Activity(j).Master.numConstraints = rd.ReadLine
+                                ReDim PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(PL.Activity(i).Master.Plan.Activity(j).Master.numConstraints - 1)
+                                For k = 0 To PL.Activity(i).Master.Plan.Activity(j).Master.numConstraints - 1
+                                    PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).Type = rd.ReadLine
+                                    PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).Name = rd.ReadLine
+                                    PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).FirstDay = rd.ReadLine
+                                    PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).LastDay = rd.ReadLine
+                                    PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).Activity = rd.ReadLine
+                                    PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).ActivityNo = rd.ReadLine
+                                    PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).AllYears = rd.ReadLine
+                                    PL.Activity(i).Master.Plan.Activity(j).Master.Constraints(k).tempNo = rd.ReadLine
+                                Next
+                                ReadConstraints(PL.Activity(i).Master.Plan.Activity(j).Master.Plan, rd)
                             End If
-                        Next
-                    End If
-
+                        End If
+                    Next
                 End If
-            Next
+
+            End If
+        Next
         ' ReDim without Preserve discards any earlier crew assignments, leaving one empty slot per
         ' activity.
         ReDim PL.crewActivity(PL.numActivity - 1, 0)
